@@ -1,0 +1,10 @@
+namespace PocketSudoku
+{
+    public enum ClearTypeAction
+    {
+        Null,
+        EnableSystemWide,
+        EnablePocketSudoku,
+        LeaveDisabled,
+    }
+}

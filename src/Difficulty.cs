@@ -1,0 +1,14 @@
+namespace PocketSudoku
+{
+    public enum Difficulty
+    {
+        VeryEasy,
+        Easy,
+        Medium,
+        Hard,
+        VeryHard,
+        Expert,
+        Unknown,
+        Invalid,
+    }
+}

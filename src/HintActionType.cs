@@ -1,0 +1,8 @@
+namespace PocketSudoku
+{
+    public enum HintActionType
+    {
+        SetNumber,
+        ClearPencilMark
+    }
+}

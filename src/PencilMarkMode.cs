@@ -1,0 +1,11 @@
+using System.Xml.Serialization;
+
+namespace PocketSudoku
+{
+    public enum PencilMarkMode
+    {
+        Manual,
+        SemiAutomatic,
+        Automatic,
+    }
+}
