@@ -157,7 +157,7 @@ Public Class Sudoku
             pPuzzleNumber = seed
             s = seed.ToString()
             ' The last digit of a puzzle number is its difficulty. Digits 4 to 9 fall back to
-            ' Advanced here, while Load maps them to Beginner.
+            ' Advanced, here and in Load.
             pDifficulty = CType(s.Substring(s.Length - 1, 1), Short)
             If pDifficulty > level.Supreme Then
                 pDifficulty = level.Advanced
@@ -325,7 +325,7 @@ Public Class Sudoku
                 pDifficulty = CType(s.Substring(s.Length - 1, 1),  _
                  Short)
                 If pDifficulty > level.Supreme Then
-                    pDifficulty = level.Beginner
+                    pDifficulty = level.Advanced
                 End If
             Else
                 pPuzzleNumber = 0
@@ -396,8 +396,8 @@ Public Class Sudoku
     ''' <summary>
     ''' This is one level of guessing. For each block, each candidate of its empty cell with the
     ''' fewest candidates is tried, followed by deduction. The first guess that completes the grid
-    ''' is kept and the others are rolled back. Candidate strings are used as they stand when
-    ''' called.
+    ''' with a valid solution is kept and the others are rolled back. Candidate strings are used
+    ''' as they stand when called.
     ''' </summary>
     Public Sub SolveWithGuess()
 
@@ -413,7 +413,7 @@ Public Class Sudoku
                 For i = 0 To ans.Length - 1
                     BackupPuzzle()
                     cell.Value = CType(ans.Substring(i, 1), Short)
-                    If SolveKnown() Then Exit Sub
+                    If SolveKnown() AndAlso CheckSolution() Then Exit Sub
                     RestorePuzzle()
                 Next
             End If
@@ -772,9 +772,9 @@ Public Class Sudoku
         Dim count As Short
 
         For row As Short = 1 To 9
-            ' Next(1, 9) excludes its upper bound, so the starting column is 1 to 8. The scan
+            ' Next(1, 10) excludes its upper bound, so the starting column is 1 to 9. The scan
             ' wraps from 9 back to 1 and gives up when it returns to the start column.
-            col = CType(rnd.Next(1, 9), Short)
+            col = CType(rnd.Next(1, 10), Short)
             count = col
             block = GetBlock(row, col)
             ' colFlag and blockFlag limit the digit to one cell per column and per block; the row
@@ -1006,10 +1006,10 @@ Public Class Sudoku
             max = 9
         End If
 
-        ' With symmetric on, only rows and columns 1 to 5 are visited, and each removal also
-        ' clears the rotated partner.
+        ' With symmetric on, only rows 1 to 5 are visited, and each removal also clears the
+        ' rotated partner.
         For row As Short = 1 To max
-            For col = 1 To max
+            For col = 1 To 9
                 If pPuzzle(row, col).Fixed Then
 
                     If symmetric Then
@@ -1542,7 +1542,7 @@ Public Class Sudoku
 
     ''' <summary>
     ''' Keeps drawing until it lands on a cell that is not fixed. Rows and columns are drawn from 1
-    ''' to 8.
+    ''' to 9.
     ''' </summary>
     Private Function RandomUnfixedCell() As SudCell
 
@@ -1550,8 +1550,8 @@ Public Class Sudoku
         Dim col, row As Short
 
         Do
-            row = CType(rnd.Next(1, 9), Short)
-            col = CType(rnd.Next(1, 9), Short)
+            row = CType(rnd.Next(1, 10), Short)
+            col = CType(rnd.Next(1, 10), Short)
             cell = pPuzzle(row, col)
         Loop While cell.Fixed
 

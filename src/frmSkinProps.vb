@@ -19,7 +19,7 @@ Public Class frmSkinProps
     Public changed As Boolean
 
     Private Sub frmSkinProps_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        appPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        appPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         Skin = New SudokuSkin
         Skin.AppPath = appPath
         ' The swatch is copied into a Bitmap so GetPixel can read it; mouse coordinates are used

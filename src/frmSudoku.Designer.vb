@@ -429,6 +429,8 @@ Partial Class frmSudoku
         'frmSudoku
         '
         Me.BackColor = System.Drawing.Color.AliceBlue
+        Me.ClientSize = New System.Drawing.Size(240, 298)
+        Me.ToolBar.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.labGridMess)
         Me.Controls.Add(Me.panBottom)
         Me.Controls.Add(Me.picGrid)

@@ -89,7 +89,7 @@ Public Class frmSudoku
         tbInp.Style = ToolBarButtonStyle.ToggleButton
         tbPen.Pushed = True
 
-        appPath = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly.GetName.CodeBase)
+        appPath = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly.Location)
         autoPuzzleFile = appPath & "\current.sud"
         ' The grid bitmap is created from picGrid's size, so the size must be set before
         ' PaintSplashScreen runs.
@@ -608,8 +608,8 @@ Public Class frmSudoku
         Sud(prevCell.Row, prevCell.Col).Value = prevCell.Value
         Sud(prevCell.Row, prevCell.Col).Possible = prevCell.Possible
         Sud(prevCell.Row, prevCell.Col).Fixed = prevCell.Fixed
-        PaintCell(prevCell, True)
-        HighlightCell(prevCell)
+        PaintCell(Sud(prevCell.Row, prevCell.Col), True)
+        HighlightCell(Sud(prevCell.Row, prevCell.Col))
     End Sub
 
     Dim pauseSec As Long
@@ -663,11 +663,12 @@ Public Class frmSudoku
 
     Private Sub picGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picGrid.MouseUp
         If inSplashScreen Or paused Then Return
-        ' The cell is found by dividing by the cell size alone. Taps past the ninth cell, for
-        ' example x 234 to 239 with size 26, give 10 and are rejected.
-        Dim col As Short = CType(Int(e.X / cellSkin.Size) + 1, Short)
+        ' The cell is found by the inverse of PaintCell's formula: each block of three cells is
+        ' 3 * size + 2 pixels wide and starts 1 pixel in.
+        Dim blockSize As Short = CType(cellSkin.Size * 3 + 2, Short)
+        Dim col As Short = CType(Int((e.X - 1) / blockSize) * 3 + Int(((e.X - 1) Mod blockSize) / cellSkin.Size) + 1, Short)
         If col < 1 Or col > 9 Then Return
-        Dim row As Short = CType(Int(e.Y / cellSkin.Size) + 1, Short)
+        Dim row As Short = CType(Int((e.Y - 1) / blockSize) * 3 + Int(((e.Y - 1) Mod blockSize) / cellSkin.Size) + 1, Short)
         If row < 1 Or row > 9 Then Return
         ' A clue outline or the stats screen has been drawn over the grid, so it is repainted
         ' first.
@@ -881,9 +882,8 @@ Public Class frmSudoku
                 ShowMessage(s1 & cell.Substring(4).Replace("column", "col"))
             End If
             modified = True
+            penaltyTime += 300
         End If
-        ' The 300 is added even when no cell was solved.
-        penaltyTime += 300
     End Sub
 
     Private Sub mnuSolveLogic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSolveLogic.Click
