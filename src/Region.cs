@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using PocketSudoku.Settings;
 
 namespace PocketSudoku
 {
@@ -578,7 +577,7 @@ namespace PocketSudoku
                                         }
                                     }
                                 }
-                                else
+                                else if (numbers[j].Length > 0)
                                 {
                                     tempList.Add((byte)(j + 1));
                                 }

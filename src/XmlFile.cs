@@ -91,6 +91,18 @@ namespace PocketSudoku
 			return value;
 		}
 
+		/// <summary>
+		/// the key that holds the value, or "" when none does
+		/// </summary>
+		public string ContainsValue(string Value)
+		{
+			foreach (KeyValuePair<string, string> pair in m_Dictionary)
+			{
+				if (pair.Value == Value) return pair.Key;
+			}
+			return "";
+		}
+
 		public void Set(string Key, string Value)
 		{
 			m_Dictionary[Key] = Value;

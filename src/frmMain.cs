@@ -151,7 +151,7 @@ namespace PocketSudoku
 			Settings = new Settings(AppPath + "pocketsudoku.xml");
 
             // Load only English so we can check ClearType
-            if (Settings.ClearType == ClearTypeAction.LeaveEnabled) {
+            if (Settings.ClearType == ClearTypeAction.Null) {
                 if (this.Width < 400) { // They enabled clearType themselves, probably
                     Language = new XmlFile(AppPath + "Languages\\English.xml", "Language");
                     CheckClearType();
@@ -583,8 +583,8 @@ namespace PocketSudoku
 			int width = pictureBox1.ClientSize.Width;
 			int height = pictureBox1.ClientSize.Height;
 
-			m_iColumn = (byte)(e.X / (width / (int)Board.Width));
-			m_iRow = (byte)(e.Y / (height / (int)Board.Height));
+			m_iColumn = (byte)(e.X * Board.Width / width);
+			m_iRow = (byte)(e.Y * Board.Height / height);
 			m_bCleared = false;
 
 			clearTimer.Enabled = true;
@@ -646,8 +646,8 @@ namespace PocketSudoku
 			int width = pictureBox1.ClientSize.Width;
 			int height = pictureBox1.ClientSize.Height;
 
-			byte i = (byte)(e.X / (width / (int)Board.Width));
-			byte j = (byte)(e.Y / (height / (int)Board.Height));
+			byte i = (byte)(e.X * Board.Width / width);
+			byte j = (byte)(e.Y * Board.Height / height);
 
 			// Colour mode
 			if (ColoursEnabled)
@@ -689,17 +689,18 @@ namespace PocketSudoku
 				}
 
 
+				PushToUndo();
 				byte oldNumber = Board[i, j].Number;
 				Board[i, j].Number = (byte)GetCurrentNumber();
 			
 				if (!Settings.AllowMistakes && !Board.RuleCheck())
 				{
 					Board[i, j].Number = oldNumber;
+					Undo.Pop();
 					return;
 				}
 
 
-				PushToUndo();
 				CheckCurrentHint();
 
 				// Check if finished
@@ -1115,6 +1116,7 @@ namespace PocketSudoku
 				return false;
 			}
 			GridCache = null;
+			pencilImageCache = null;
 			CurrentHint = null;
 			pictureBox1.Invalidate();
 			UnPause();
@@ -2181,6 +2183,7 @@ namespace PocketSudoku
             this.toolBar1.Buttons.Add(this.tbColour3);
             this.toolBar1.Buttons.Add(this.tbColour4);
             this.toolBar1.ImageList = this.imgsToolbar;
+            this.toolBar1.Dock = System.Windows.Forms.DockStyle.Bottom;
             this.toolBar1.Name = "toolBar1";
             this.toolBar1.ButtonClick += new System.Windows.Forms.ToolBarButtonClickEventHandler(this.toolBar1_ButtonClick);
             // 
@@ -2290,7 +2293,7 @@ namespace PocketSudoku
             this.AutoScaleDimensions = new System.Drawing.SizeF(96F, 96F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi;
             this.BackColor = System.Drawing.Color.White;
-            this.ClientSize = new System.Drawing.Size(240, 268);
+            this.ClientSize = new System.Drawing.Size(240, 268 + this.toolBar1.Height);
             this.Controls.Add(this.lblNumber);
             this.Controls.Add(this.lblStatus);
             this.Controls.Add(this.pictureBox1);

@@ -8,11 +8,11 @@ namespace PocketSudoku
 {
     public partial class frmNewHighScore : Form
     {
-        private CXmlSettings entries;
+        private XmlFile entries;
 
         private string filename;
 
-        public frmNewHighScore( CXmlSettings lang, TimeSpan time )
+        public frmNewHighScore( XmlFile lang, TimeSpan time )
         {
             InitializeComponent();
 
@@ -22,8 +22,8 @@ namespace PocketSudoku
             path = Path.GetDirectoryName( path ) + '\\';
             this.filename = path + "recenthighs.xml";
 
-            this.entries = new CXmlSettings( );
-            if( entries.LoadFromFile( this.filename ) )
+            this.entries = new XmlFile( );
+            if( entries.Open( this.filename ) )
             {
                 LoadList( );
 
@@ -35,7 +35,7 @@ namespace PocketSudoku
             this.cbName.Focus( );
         }
 
-        public static string Display( CXmlSettings lang, TimeSpan time )
+        public static string Display( XmlFile lang, TimeSpan time )
         {
             frmNewHighScore form = new frmNewHighScore( lang, time );
 
@@ -71,7 +71,7 @@ namespace PocketSudoku
 
             entries.Set( "n1", name );
 
-            entries.SaveToFile( this.filename, "Highs" );
+            entries.Save( this.filename, "Highs" );
         }
 
         public void LoadList( )
@@ -81,7 +81,7 @@ namespace PocketSudoku
             for( int n = 1; n <= 10; n++ )
             {
                 string name = entries.Get( "n" + n.ToString( ) );
-                if( name != "?" ) this.cbName.Items.Add( name );
+                if( !name.StartsWith( "?" ) ) this.cbName.Items.Add( name );
             }
         }
 
