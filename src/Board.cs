@@ -31,6 +31,7 @@ namespace PocketSudoku
 		private List<Region> m_Diagonals = new List<Region>();
 		private List<Region> m_Regions = new List<Region>();
 		private Random m_Random = new Random();
+		private int m_Nodes;            // what is left of a search's budget
 
 		private PencilMarkMode m_PencilMarkMode = PencilMarkMode.Manual;
 		public PencilMarkMode PencilMarkMode
@@ -247,7 +248,8 @@ namespace PocketSudoku
 				{
 					m_Layout[c.Position.Y * Dimension + c.Position.X] = (byte)c.Sector.Id;
 				}
-				if (SolveBruteForce(false) > 0) return;
+				int[] solution = null;
+				if (Search(GetValues(), 1, true, ref solution, 100000) > 0) return;
 				BuildRegions((byte[])regular.Clone());
 			}
 		}
@@ -469,7 +471,7 @@ namespace PocketSudoku
 		{
 			int[] values = GetValues();
 			int[] solution = null;
-			int count = Search(values, 2, false, ref solution);
+			int count = Search(values, 2, false, ref solution, int.MaxValue);
 			if (fill && count == 1)
 			{
 				SetValues(solution, false);
@@ -499,9 +501,9 @@ namespace PocketSudoku
 
 		/// <summary>
 		/// backtracking on bit masks, always at the empty cell with the fewest candidates; counts
-		/// solutions up to max and keeps the first in solution
+		/// solutions up to max and keeps the first in solution; -1 when it needs more than nodes steps
 		/// </summary>
-		private int Search(int[] values, int max, bool random, ref int[] solution)
+		private int Search(int[] values, int max, bool random, ref int[] solution, int nodes)
 		{
 			int cells = values.Length;
 			int[][] regionsOf = new int[cells][];
@@ -520,12 +522,14 @@ namespace PocketSudoku
 				}
 			}
 			int count = 0;
+			m_Nodes = nodes;
 			Search((int[])values.Clone(), regionsOf, used, max, random, ref count, ref solution);
-			return count;
+			return m_Nodes < 0 ? -1 : count;
 		}
 
 		private void Search(int[] values, int[][] regionsOf, int[] used, int max, bool random, ref int count, ref int[] solution)
 		{
+			if (--m_Nodes < 0) return;
 			int full = ((1 << (Dimension + 1)) - 1) & ~1;
 			int best = -1, bestMask = 0, bestCount = int.MaxValue;
 			for (int i = 0; i < values.Length; ++i)
@@ -570,7 +574,7 @@ namespace PocketSudoku
 				Search(values, regionsOf, used, max, random, ref count, ref solution);
 				foreach (int r in regionsOf[best]) used[r] &= ~(1 << v);
 				values[best] = 0;
-				if (count >= max) return;
+				if (count >= max || m_Nodes < 0) return;
 			}
 		}
 
@@ -598,10 +602,10 @@ namespace PocketSudoku
 			int[] best = null;
 			Difficulty bestRating = Difficulty.Invalid;
 			List<List<int>> groups = SymmetryGroups();
-			for (int attempt = 0; attempt < 8; ++attempt)
+			for (int attempt = 0; attempt < 8 || best == null; ++attempt)
 			{
 				int[] puzzle = null;
-				Search(new int[Dimension * Dimension], 1, true, ref puzzle);
+				if (Search(new int[Dimension * Dimension], 1, true, ref puzzle, 100000) != 1) continue;
 				for (int k = groups.Count - 1; k > 0; --k)
 				{
 					int j = m_Random.Next(k + 1);
@@ -612,7 +616,7 @@ namespace PocketSudoku
 					int[] saved = (int[])puzzle.Clone();
 					foreach (int i in group) puzzle[i] = 0;
 					int[] solution = null;
-					if (Search(puzzle, 2, false, ref solution) != 1 || (target < Difficulty.Expert && work.Rate(puzzle) > target))
+					if (Search(puzzle, 2, false, ref solution, 20000) != 1 || (target < Difficulty.Expert && work.Rate(puzzle) > target))
 					{
 						puzzle = saved;
 					}

@@ -1,0 +1,166 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using PocketSudoku;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+public class FormTests : IDisposable
+{
+	private const BindingFlags Flags = BindingFlags.Instance | BindingFlags.NonPublic;
+	private readonly frmMain form;
+
+	public FormTests()
+	{
+		string dir = AppDomain.CurrentDomain.BaseDirectory;
+		File.Delete(Path.Combine(dir, "current.sud"));
+		File.WriteAllText(Path.Combine(dir, "pocketsudoku.xml"), "<Settings><ClearType>LeaveDisabled</ClearType></Settings>");
+		form = new frmMain();
+		form.Show();
+		for (int i = 0; i < 600 && !(bool)Field("NewBoardReady"); ++i)
+		{
+			Application.DoEvents();
+			System.Threading.Thread.Sleep(50);
+		}
+		Call("gameNew_Click", null, EventArgs.Empty);
+	}
+
+	public void Dispose()
+	{
+		form.Dispose();
+	}
+
+	private object Field(string name)
+	{
+		return typeof(frmMain).GetField(name, Flags).GetValue(form);
+	}
+
+	private object Call(string name, params object[] args)
+	{
+		return typeof(frmMain).GetMethod(name, Flags).Invoke(form, args);
+	}
+
+	private Board Board
+	{
+		get { return (Board)Field("Board"); }
+	}
+
+	private void Tap(int x, int y)
+	{
+		Control box = (Control)Field("pictureBox1");
+		MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1,
+			x == 8 ? box.ClientSize.Width - 4 : (int)((x + 0.5) * box.ClientSize.Width / 9),
+			(int)((y + 0.5) * box.ClientSize.Height / 9), 0);
+		Call("MousePressed", null, e);
+		Call("MouseReleased", null, e);
+	}
+
+	private int EmptyRowInLastColumn()
+	{
+		for (int y = 0; y < 9; ++y)
+			if (Board[8, y].Number == 0) return y;
+		throw new Exception("no empty cell");
+	}
+
+	[Fact]
+	public void TapInLastColumnEntersTheNumberAndUndoTakesItBack()
+	{
+		int y = EmptyRowInLastColumn();
+		Board solved = Board.Clone();
+		solved.SolveBruteForce(true);
+		byte n = solved[8, y].Number;
+		Call("SetCurrentNumber", (int)n);
+		Tap(8, y);
+		Assert.Equal(n, Board[8, y].Number);
+		Call("gameUndo_Click", null, EventArgs.Empty);
+		Assert.Equal(0, Board[8, y].Number);
+		Call("gameRedo_Click", null, EventArgs.Empty);
+		Assert.Equal(n, Board[8, y].Number);
+	}
+
+	[Fact]
+	public void WrongNumberIsRefusedWhileMistakesAreNotAllowed()
+	{
+		int y = EmptyRowInLastColumn();
+		byte given = 0;
+		for (int x = 0; x < 9 && given == 0; ++x) given = Board[x, y].Number;
+		Call("SetCurrentNumber", (int)given);
+		Tap(8, y);
+		Assert.Equal(0, Board[8, y].Number);
+	}
+
+	[Fact]
+	public void HintSelectsItsNumbersAndNamesTheStep()
+	{
+		Call("gameHint_Click", null, EventArgs.Empty);
+		Hint hint = (Hint)Field("CurrentHint");
+		Assert.Equal(hint.Numbers, ((List<byte>)Field("SelectedNumbers")).ToArray());
+		Assert.Equal(hint.Text, ((Control)Field("lblStatus")).Text);
+		Assert.DoesNotContain("?", hint.Text);
+		Assert.True(Board.Game.UsedHints);
+	}
+
+	[Fact]
+	public void OpeningAnotherSizeDropsThePencilPictures()
+	{
+		((Control)Field("pictureBox1")).Refresh();
+		Board big = new Board();
+		big.SectorWidth = 4;
+		big.SectorHeight = 4;
+		big.SetUp();
+		string file = Path.GetTempFileName();
+		big.SaveToFile(file);
+		Assert.True((bool)Call("DoOpenFile", file));
+		Assert.Null(Field("pencilImageCache"));
+		((Control)Field("pictureBox1")).Refresh();
+		Assert.Equal(16, Board.Dimension);
+	}
+
+	[Fact]
+	public void ColourModeColoursTappedCells()
+	{
+		ToolBar bar = (ToolBar)Field("toolBar1");
+		Call("toolBar1_ButtonClick", bar, new ToolBarButtonClickEventArgs((ToolBarButton)Field("tbColours")));
+		Call("toolBar1_ButtonClick", bar, new ToolBarButtonClickEventArgs((ToolBarButton)Field("tbColour3")));
+		Tap(0, 0);
+		Assert.Equal(3, Board[0, 0].Colour);
+		Assert.Equal(DockStyle.Bottom, bar.Dock);
+	}
+
+	[Fact]
+	public void LongStatusTextScrolls()
+	{
+		Control status = (Control)Field("lblStatus");
+		status.Text = new string('x', 200);
+		status.Refresh();
+		Timer timer = (Timer)typeof(ScrollingLabel).GetField("m_Timer", Flags).GetValue(status);
+		Assert.True(timer.Enabled);
+	}
+}
+
+public class SettingsTests
+{
+	[Fact]
+	public void SettingsAreSavedAndReadAgain()
+	{
+		string file = Path.GetTempFileName();
+		File.Delete(file);
+		Settings s = new Settings(file);
+		Assert.Equal(ClearTypeAction.Null, s.ClearType);
+		Assert.Equal(400, s.ClearDelay);
+		Assert.True(s.AutoPause);
+		s.ClearType = ClearTypeAction.EnableSystemWide;
+		s.UndoDepth = 5;
+		s.SkipNumbers = true;
+		s.Language = "Other";
+		s.Save();
+		Settings again = new Settings(file);
+		Assert.Equal(ClearTypeAction.EnableSystemWide, again.ClearType);
+		Assert.Equal(5, again.UndoDepth);
+		Assert.True(again.SkipNumbers);
+		Assert.Equal("Other", again.Language);
+	}
+}
