@@ -222,8 +222,9 @@ namespace PocketSudoku
 		}
 
 		/// <summary>
-		/// swaps neighbouring cells of different sectors while both sectors stay connected, and
-		/// keeps a layout only if it admits a solution
+		/// moves a cell into the neighbouring sector and another cell of that sector that touches
+		/// the first one back, while both sectors stay connected; keeps a layout only if it admits a
+		/// solution
 		/// </summary>
 		private void MakeSquiggly()
 		{
@@ -237,11 +238,13 @@ namespace PocketSudoku
 					if (b == null || a.Sector == b.Sector) continue;
 					Region ra = a.Sector, rb = b.Sector;
 					a.Sector = rb;
-					b.Sector = ra;
+					List<Cell> back = rb.Cells.FindAll(c => c != a && Touches(c, ra));
+					Cell d = back.Count > 0 ? back[m_Random.Next(back.Count)] : a;
+					d.Sector = ra;
 					if (!ra.CheckConnected() || !rb.CheckConnected())
 					{
+						d.Sector = rb;
 						a.Sector = ra;
-						b.Sector = rb;
 					}
 				}
 				foreach (Cell c in m_Cells)
@@ -252,6 +255,15 @@ namespace PocketSudoku
 				if (Search(GetValues(), 1, true, ref solution, 100000) > 0) return;
 				BuildRegions((byte[])regular.Clone());
 			}
+		}
+
+		private static bool Touches(Cell c, Region sector)
+		{
+			foreach (Cell n in new Cell[] { c.Left, c.Right, c.Top, c.Bottom })
+			{
+				if (n != null && n.Sector == sector) return true;
+			}
+			return false;
 		}
 
 		#endregion

@@ -57,18 +57,18 @@ public class BoardTests
 	[Fact]
 	public void SquigglySectorsAreConnectedAndSolvable()
 	{
-		Board b = Regular(3, 2);
+		Board b = new Board();
 		b.Squiggly = true;
 		b.HasDiagonals = true;
 		b.SetUp();
 		Dictionary<Region, int> sizes = new Dictionary<Region, int>();
-		for (int x = 0; x < 6; ++x)
-			for (int y = 0; y < 6; ++y)
+		for (int x = 0; x < 9; ++x)
+			for (int y = 0; y < 9; ++y)
 			{
 				Assert.True(b[x, y].Sector.CheckConnected());
 				sizes[b[x, y].Sector] = b[x, y].Sector.Cells.Count;
 			}
-		Assert.All(sizes.Values, n => Assert.Equal(6, n));
+		Assert.All(sizes.Values, n => Assert.Equal(9, n));
 		Assert.NotEqual(new Board().Shape, b.Shape);
 		Assert.Equal(2, b.SolveBruteForce(false));
 	}
