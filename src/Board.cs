@@ -33,7 +33,7 @@ namespace PocketSudoku
 		private Random m_Random = new Random();
 		private int m_Nodes;            // what is left of a search's budget
 
-		private PencilMarkMode m_PencilMarkMode = PencilMarkMode.Manual;
+		private PencilMarkMode m_PencilMarkMode = PencilMarkMode.Automatic;   // as the menu shows at the start
 		public PencilMarkMode PencilMarkMode
 		{
 			get
@@ -762,6 +762,7 @@ namespace PocketSudoku
 				if (fileName.ToLower().EndsWith(".txt"))
 				{
 					if (!b.ReadText(File.ReadAllLines(fileName))) return false;
+					b.PencilMarkMode = PencilMarkMode;
 				}
 				else
 				{

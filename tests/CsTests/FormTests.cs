@@ -82,6 +82,18 @@ public class FormTests : IDisposable
 	}
 
 	[Fact]
+	public void FirstGameKeepsTheAutomaticPencilMarksTheMenuShows()
+	{
+		int y = EmptyRowInLastColumn();
+		byte n = Board[8, y].PencilMarks.GetList()[0];
+		Call("SetCurrentNumber", (int)n);
+		Tap(8, y);
+		Assert.Equal(PencilMarkMode.Automatic, Board.PencilMarkMode);
+		for (int k = 0; k < 9; ++k)
+			Assert.False(Board[8, k].PencilMarks[n]);
+	}
+
+	[Fact]
 	public void WrongNumberIsRefusedWhileMistakesAreNotAllowed()
 	{
 		int y = EmptyRowInLastColumn();
