@@ -17,6 +17,7 @@ namespace PocketSudoku
 			this.txtHelp.Multiline = true;
 			this.txtHelp.ReadOnly = true;
 			this.txtHelp.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
+			this.txtHelp.TabStop = false;
 			// 
 			// frmHelp
 			// 
