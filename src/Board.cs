@@ -32,6 +32,7 @@ namespace PocketSudoku
 		private List<Region> m_Regions = new List<Region>();
 		private Random m_Random = new Random();
 		private int m_Nodes;            // what is left of a search's budget
+		private int[] m_Solution;       // a solution that MakeSquiggly kept the layout to
 
 		private PencilMarkMode m_PencilMarkMode = PencilMarkMode.Automatic;   // as the menu shows at the start
 		public PencilMarkMode PencilMarkMode
@@ -173,6 +174,7 @@ namespace PocketSudoku
 		private void BuildRegions(byte[] layout)
 		{
 			m_Layout = layout;
+			m_Solution = null;
 			m_Cells = new Cell[Dimension, Dimension];
 			m_Rows.Clear();
 			m_Columns.Clear();
@@ -219,27 +221,31 @@ namespace PocketSudoku
 			m_Regions.AddRange(m_Sectors);
 			m_Regions.AddRange(m_Diagonals);
 			Language = m_Language;
+			PencilMarkMode = m_PencilMarkMode;     // new cells get their candidates in Automatic mode
 		}
 
 		/// <summary>
-		/// moves a cell into the neighbouring sector and another cell of that sector that touches
-		/// the first one back, while both sectors stay connected; keeps a layout only if it admits a
-		/// solution
+		/// fills the board with a random solution, then moves a cell into the neighbouring sector
+		/// and that sector's cell holding the same number back, while both sectors stay connected,
+		/// so every layout keeps that solution
 		/// </summary>
 		private void MakeSquiggly()
 		{
-			byte[] regular = (byte[])m_Layout.Clone();
-			for (int attempt = 0; attempt < 20; ++attempt)
+			string regular = Shape;
+			for (int attempt = 0; attempt < 20 && Shape == regular; ++attempt)
 			{
-				for (int swaps = 0; swaps < Dimension * Dimension * 4; ++swaps)
+				int[] solution = null;
+				if (Search(GetValues(), 1, true, ref solution, 100000) != 1) continue;
+				m_Solution = solution;
+				for (int swaps = 0; swaps < Dimension * Dimension * 40; ++swaps)
 				{
 					Cell a = m_Cells[m_Random.Next(Dimension), m_Random.Next(Dimension)];
 					Cell b = m_Random.Next(2) == 0 ? a.Right : a.Bottom;
 					if (b == null || a.Sector == b.Sector) continue;
 					Region ra = a.Sector, rb = b.Sector;
+					int n = solution[a.Position.Y * Dimension + a.Position.X];
+					Cell d = rb.Cells.Find(c => solution[c.Position.Y * Dimension + c.Position.X] == n);
 					a.Sector = rb;
-					List<Cell> back = rb.Cells.FindAll(c => c != a && Touches(c, ra));
-					Cell d = back.Count > 0 ? back[m_Random.Next(back.Count)] : a;
 					d.Sector = ra;
 					if (!ra.CheckConnected() || !rb.CheckConnected())
 					{
@@ -251,19 +257,7 @@ namespace PocketSudoku
 				{
 					m_Layout[c.Position.Y * Dimension + c.Position.X] = (byte)c.Sector.Id;
 				}
-				int[] solution = null;
-				if (Search(GetValues(), 1, true, ref solution, 100000) > 0) return;
-				BuildRegions((byte[])regular.Clone());
 			}
-		}
-
-		private static bool Touches(Cell c, Region sector)
-		{
-			foreach (Cell n in new Cell[] { c.Left, c.Right, c.Top, c.Bottom })
-			{
-				if (n != null && n.Sector == sector) return true;
-			}
-			return false;
 		}
 
 		#endregion
@@ -359,7 +353,7 @@ namespace PocketSudoku
 			int solutions = SolveBruteForce(false);
 			if (solutions == 0)
 				Difficulty = Difficulty.Invalid;
-			else if (solutions > 1)
+			else if (solutions != 1)
 				Difficulty = Difficulty.Unknown;
 			else
 				Difficulty = new Board(this).Solve();
@@ -407,13 +401,17 @@ namespace PocketSudoku
 		/// Easy: single position (a number with one place in a region);
 		/// Medium: all of a number in a sector on one line, or all on a line in one sector;
 		/// Hard: naked pairs, triples, ...; VeryHard: hidden pairs, triples, ...;
-		/// Expert: brute force was needed; Invalid: no solution; Unknown: several solutions.
+		/// Expert: brute force was needed; Invalid: no solution; Unknown: several solutions, or more
+		/// than the brute force search's budget.
 		/// </summary>
 		public Difficulty Solve()
 		{
 			Hints.Clear();
 			if (!RuleCheck()) return Difficulty.Invalid;
-			SetCandidateMarks();
+			if (PencilMarkMode != PencilMarkMode.Automatic)
+			{
+				SetCandidateMarks();    // in Automatic mode the marks are the candidates less what the player cleared
+			}
 			Difficulty hardest = Difficulty.VeryEasy;
 			Difficulty step;
 			while ((step = SolveStep()) != Difficulty.Unknown)
@@ -426,7 +424,7 @@ namespace PocketSudoku
 				{
 					int solutions = SolveBruteForce(true);
 					if (solutions == 0) return Difficulty.Invalid;
-					if (solutions > 1) return Difficulty.Unknown;
+					if (solutions != 1) return Difficulty.Unknown;
 					return Difficulty.Expert;
 				}
 			}
@@ -477,13 +475,13 @@ namespace PocketSudoku
 
 		/// <summary>
 		/// counts the solutions of the board as it stands, stopping at 2; with fill and one
-		/// solution, fills it in
+		/// solution, fills it in; -1 when the search runs out of its budget
 		/// </summary>
 		public int SolveBruteForce(bool fill)
 		{
 			int[] values = GetValues();
 			int[] solution = null;
-			int count = Search(values, 2, false, ref solution, int.MaxValue);
+			int count = Search(values, 2, false, ref solution, 1000000);
 			if (fill && count == 1)
 			{
 				SetValues(solution, false);
@@ -602,8 +600,8 @@ namespace PocketSudoku
 		#region Generating
 
 		/// <summary>
-		/// makes a random puzzle with one solution, aiming at the Difficulty set; Difficulty then
-		/// holds the rating of the puzzle made
+		/// makes a random puzzle with one solution, aiming at the Difficulty set, from new filled
+		/// grids for up to Dimension seconds; Difficulty then holds the rating of the puzzle made
 		/// </summary>
 		public void Generate()
 		{
@@ -614,10 +612,11 @@ namespace PocketSudoku
 			int[] best = null;
 			Difficulty bestRating = Difficulty.Invalid;
 			List<List<int>> groups = SymmetryGroups();
-			for (int attempt = 0; attempt < 8 || best == null; ++attempt)
+			DateTime start = DateTime.Now;
+			while (best == null || (DateTime.Now - start).TotalSeconds < Dimension)
 			{
-				int[] puzzle = null;
-				if (Search(new int[Dimension * Dimension], 1, true, ref puzzle, 100000) != 1) continue;
+				int[] puzzle = m_Solution == null ? null : (int[])m_Solution.Clone();
+				if (puzzle == null && Search(new int[Dimension * Dimension], 1, true, ref puzzle, 100000) != 1) continue;
 				for (int k = groups.Count - 1; k > 0; --k)
 				{
 					int j = m_Random.Next(k + 1);

@@ -59,9 +59,17 @@ namespace PocketSudoku
 			return list.ToArray();
 		}
 
+		/// <summary>
+		/// in Automatic mode the marks become the cell's candidates, in the other modes none
+		/// </summary>
 		public void Clear()
 		{
 			m_Marks = new bool[17];
+			if (m_Cell.Board.PencilMarkMode != PencilMarkMode.Automatic) return;
+			for (byte n = 1; n <= m_Cell.Board.Dimension; ++n)
+			{
+				AutoUpdate(n, false);
+			}
 		}
 
 		/// <summary>

@@ -1119,6 +1119,7 @@ namespace PocketSudoku
 			pencilImageCache = null;
 			CurrentHint = null;
 			pictureBox1.Invalidate();
+			SetCurrentNumber(1);
 			UnPause();
             return true;
 		}
@@ -1642,6 +1643,19 @@ namespace PocketSudoku
                 tbColour3.Pushed = false;
                 tbColour4.Pushed = true;
             }
+        }
+
+        /// <summary>
+        /// the ToolBar takes Up and Down as focus moves; the form's KeyDown gets them instead
+        /// </summary>
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            if (keyData == Keys.Up || keyData == Keys.Down)
+            {
+                OnKeyDown(new KeyEventArgs(keyData));
+                return true;
+            }
+            return base.ProcessDialogKey(keyData);
         }
 
         private void frmMain_KeyDown(object sender, KeyEventArgs e)

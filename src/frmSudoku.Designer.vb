@@ -396,7 +396,7 @@ Partial Class frmSudoku
         Me.labClock.Font = New System.Drawing.Font("Tahoma", 11.25!, System.Drawing.FontStyle.Regular)
         Me.labClock.ForeColor = System.Drawing.Color.Gray
         Me.labClock.Location = New System.Drawing.Point(166, 5)
-        Me.labClock.Size = New System.Drawing.Size(50, 16)
+        Me.labClock.Size = New System.Drawing.Size(50, 20)
         Me.labClock.Text = "0:0:"
         Me.labClock.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -405,7 +405,7 @@ Partial Class frmSudoku
         Me.labSeconds.Font = New System.Drawing.Font("Tahoma", 11.25!, System.Drawing.FontStyle.Regular)
         Me.labSeconds.ForeColor = System.Drawing.Color.Gray
         Me.labSeconds.Location = New System.Drawing.Point(215, 5)
-        Me.labSeconds.Size = New System.Drawing.Size(20, 16)
+        Me.labSeconds.Size = New System.Drawing.Size(20, 20)
         Me.labSeconds.Text = "00"
         '
         'labGridMess
@@ -430,6 +430,7 @@ Partial Class frmSudoku
         '
         Me.BackColor = System.Drawing.Color.AliceBlue
         Me.ClientSize = New System.Drawing.Size(240, 298)
+        Me.KeyPreview = True
         Me.ToolBar.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.labGridMess)
         Me.Controls.Add(Me.panBottom)

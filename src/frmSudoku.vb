@@ -1166,10 +1166,10 @@ Public Class frmSudoku
 
         If i <> MsgBoxResult.Yes Then Exit Sub
         Sud.SolveKnown()
-        ' Logic is tried first, and guessing only if cells remain. All 81 cells known means the
-        ' entered puzzle has a solution.
+        ' Logic is tried first, and guessing only if cells remain. All 81 cells known and a valid
+        ' grid means the entered puzzle has a solution.
         If Sud.KnownCells < 81 Then Sud.SolveWithGuess()
-        If Sud.KnownCells = 81 Then
+        If Sud.KnownCells = 81 AndAlso Sud.CheckSolution Then
             HighlightCell(currCell, True)
             MsgBox("Puzzle has been validated! Ready to solve", 64)
             busyInputtingPuzzle = False

@@ -55,22 +55,54 @@ public class BoardTests
 	}
 
 	[Fact]
-	public void SquigglySectorsAreConnectedAndSolvable()
+	public void SquigglySectorsAreIrregularConnectedAndSolvableOnEverySize()
 	{
-		Board b = new Board();
-		b.Squiggly = true;
-		b.HasDiagonals = true;
-		b.SetUp();
-		Dictionary<Region, int> sizes = new Dictionary<Region, int>();
-		for (int x = 0; x < 9; ++x)
-			for (int y = 0; y < 9; ++y)
-			{
-				Assert.True(b[x, y].Sector.CheckConnected());
-				sizes[b[x, y].Sector] = b[x, y].Sector.Cells.Count;
-			}
-		Assert.All(sizes.Values, n => Assert.Equal(9, n));
-		Assert.NotEqual(new Board().Shape, b.Shape);
-		Assert.Equal(2, b.SolveBruteForce(false));
+		foreach (byte size in new byte[] { 2, 3, 4 })
+		{
+			Board b = Regular(size, size);
+			string regular = b.Shape;
+			b.Squiggly = true;
+			b.HasDiagonals = size == 3;
+			b.SetUp();
+			Dictionary<Region, int> sizes = new Dictionary<Region, int>();
+			for (int x = 0; x < b.Dimension; ++x)
+				for (int y = 0; y < b.Dimension; ++y)
+				{
+					Assert.True(b[x, y].Sector.CheckConnected());
+					sizes[b[x, y].Sector] = b[x, y].Sector.Cells.Count;
+				}
+			Assert.All(sizes.Values, n => Assert.Equal(b.Dimension, n));
+			Assert.NotEqual(regular, b.Shape);
+			b.Difficulty = Difficulty.VeryEasy;
+			b.Generate();
+			Assert.Equal(1, b.SolveBruteForce(false));
+		}
+	}
+
+	[Fact]
+	public void GenerateTriesNewGridsUntilItReachesTheLevelAskedFor()
+	{
+		for (int i = 0; i < 2; ++i)
+		{
+			Board b = Regular(2, 3);
+			b.Difficulty = Difficulty.Medium;
+			b.Generate();
+			Assert.Equal(Difficulty.Medium, b.Difficulty);
+		}
+	}
+
+	[Fact]
+	public void BruteForceEndsWhereItsSearchRunsOut()
+	{
+		// 1 has no place in the first sector, which a search by cells finds only after trying the
+		// other numbers there in every order
+		Board b = Regular(4, 4);
+		int[][] ones = { new[] { 4, 0 }, new[] { 8, 1 }, new[] { 12, 2 }, new[] { 0, 4 }, new[] { 1, 8 }, new[] { 2, 12 } };
+		foreach (int[] p in ones) b[p[0], p[1]].Number = 1;
+		b[3, 3].Number = 2;
+		System.Threading.Tasks.Task<int> search = System.Threading.Tasks.Task.Run(() => b.SolveBruteForce(false));
+		Assert.True(search.Wait(60000));
+		Assert.Equal(-1, search.Result);
 	}
 
 	[Fact]
@@ -190,6 +222,8 @@ public class BoardTests
 	public void HiddenPairNamesOnlyItsTwoNumbers()
 	{
 		Board b = new Board();
+		b.PencilMarkMode = PencilMarkMode.Manual;
+		b.ClearPencilMarks();
 		b.HintsEnabled = true;
 		b.Language = new XmlFile();
 		byte[] placed = { 1, 2, 6, 8, 9 };

@@ -48,14 +48,42 @@ public class FormTests : IDisposable
 		get { return (Board)Field("Board"); }
 	}
 
-	private void Tap(int x, int y)
+	private MouseEventArgs At(int x, int y)
 	{
 		Control box = (Control)Field("pictureBox1");
-		MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1,
+		return new MouseEventArgs(MouseButtons.Left, 1,
 			x == 8 ? box.ClientSize.Width - 4 : (int)((x + 0.5) * box.ClientSize.Width / 9),
 			(int)((y + 0.5) * box.ClientSize.Height / 9), 0);
-		Call("MousePressed", null, e);
-		Call("MouseReleased", null, e);
+	}
+
+	private void Tap(int x, int y)
+	{
+		Call("MousePressed", null, At(x, y));
+		Call("MouseReleased", null, At(x, y));
+	}
+
+	// held until the clear delay has passed
+	private void Hold(int x, int y)
+	{
+		Call("MousePressed", null, At(x, y));
+		Call("clearTimer_Tick", null, EventArgs.Empty);
+		Call("MouseReleased", null, At(x, y));
+	}
+
+	private void Open(Board board)
+	{
+		string file = Path.GetTempFileName();
+		board.SaveToFile(file);
+		Assert.True((bool)Call("DoOpenFile", file));
+	}
+
+	private int EmptyCells()
+	{
+		int n = 0;
+		for (int x = 0; x < Board.Dimension; ++x)
+			for (int y = 0; y < Board.Dimension; ++y)
+				if (Board[x, y].Number == 0) n++;
+		return n;
 	}
 
 	private int EmptyRowInLastColumn()
@@ -116,19 +144,75 @@ public class FormTests : IDisposable
 	}
 
 	[Fact]
-	public void OpeningAnotherSizeDropsThePencilPictures()
+	public void OpeningAnotherSizeDropsThePencilPicturesAndSelectsOne()
 	{
+		Call("SetCurrentNumber", 7);
 		((Control)Field("pictureBox1")).Refresh();
-		Board big = new Board();
-		big.SectorWidth = 4;
-		big.SectorHeight = 4;
-		big.SetUp();
-		string file = Path.GetTempFileName();
-		big.SaveToFile(file);
-		Assert.True((bool)Call("DoOpenFile", file));
-		Assert.Null(Field("pencilImageCache"));
-		((Control)Field("pictureBox1")).Refresh();
-		Assert.Equal(16, Board.Dimension);
+		foreach (byte size in new byte[] { 2, 4 })
+		{
+			Board other = new Board();
+			other.SectorWidth = size;
+			other.SectorHeight = size;
+			other.SetUp();
+			Open(other);
+			Assert.Null(Field("pencilImageCache"));
+			Assert.Equal(1, (int)Call("GetCurrentNumber"));
+			((Control)Field("pictureBox1")).Refresh();
+			Assert.Equal(size * size, Board.Dimension);
+		}
+	}
+
+	[Fact]
+	public void FollowingEveryHintInAutomaticModeSolvesAHardGame()
+	{
+		Board hard = new Board();
+		hard.Difficulty = Difficulty.Hard;
+		hard.Generate();
+		Open(hard);
+		// the last number would end the game with the statistics dialog
+		for (int i = 0; i < 200 && EmptyCells() > 1; ++i)
+		{
+			Call("gameHint_Click", null, EventArgs.Empty);
+			foreach (HintAction a in ((Hint)Field("CurrentHint")).Actions)
+			{
+				Call("SetCurrentNumber", (int)a.Number);
+				if (a.Type == HintActionType.SetNumber)
+					Tap(a.CellPosition.X, a.CellPosition.Y);
+				else
+					Hold(a.CellPosition.X, a.CellPosition.Y);
+			}
+		}
+		Assert.Equal(1, EmptyCells());
+		Assert.True(Board.RuleCheck());
+	}
+
+	[Fact]
+	public void AutomaticMarksAreTheCandidatesAfterClearAndAfterAHoldClearsANumber()
+	{
+		Call("gameClear_Click", null, EventArgs.Empty);
+		for (int x = 0; x < 9; ++x)
+			for (int y = 0; y < 9; ++y)
+				Assert.Equal(9, Board[x, y].PencilMarks.GetList().Length);
+		Call("SetCurrentNumber", 5);
+		Tap(0, 0);
+		Assert.False(Board[8, 0].PencilMarks[5]);
+		Hold(0, 0);
+		Assert.Equal(0, Board[0, 0].Number);
+		Assert.Equal(9, Board[0, 0].PencilMarks.GetList().Length);
+		Assert.True(Board[8, 0].PencilMarks[5]);
+	}
+
+	[Fact]
+	public void UpAndDownSelectTheNextAndPreviousNumberWhileTheToolBarHasTheFocus()
+	{
+		Control bar = (Control)Field("toolBar1");
+		Call("SetCurrentNumber", 3);
+		foreach (Keys key in new[] { Keys.Up, Keys.Up, Keys.Down })
+		{
+			Message m = Message.Create(bar.Handle, 0x100, (IntPtr)key, IntPtr.Zero);
+			bar.PreProcessMessage(ref m);
+		}
+		Assert.Equal(4, (int)Call("GetCurrentNumber"));
 	}
 
 	[Fact]
