@@ -77,6 +77,15 @@ public class FormTests : IDisposable
 		Assert.True((bool)Call("DoOpenFile", file));
 	}
 
+	private static string Numbers(Board board)
+	{
+		string s = "";
+		for (int y = 0; y < board.Dimension; ++y)
+			for (int x = 0; x < board.Dimension; ++x)
+				s += board[x, y].Number + ",";
+		return s;
+	}
+
 	private int EmptyCells()
 	{
 		int n = 0;
@@ -213,6 +222,46 @@ public class FormTests : IDisposable
 			bar.PreProcessMessage(ref m);
 		}
 		Assert.Equal(4, (int)Call("GetCurrentNumber"));
+	}
+
+	[Fact]
+	public void SavingToAGridSlotAndOpeningItBringsTheBoardBack()
+	{
+		int y = EmptyRowInLastColumn();
+		Call("SetCurrentNumber", (int)Board[8, y].PencilMarks.GetList()[0]);
+		Tap(8, y);
+		string saved = Numbers(Board);
+		Call("fileSaveGridN_Click", Field("fileSave3"), EventArgs.Empty);
+		Call("gameClear_Click", null, EventArgs.Empty);
+		Call("fileOpenGridN_Click", Field("fileOpen3"), EventArgs.Empty);
+		Assert.Equal(saved, Numbers(Board));
+	}
+
+	[Fact]
+	public void QuitWritesTheGameThatTheNextStartResumes()
+	{
+		int y = EmptyRowInLastColumn();
+		Call("SetCurrentNumber", (int)Board[8, y].PencilMarks.GetList()[0]);
+		Tap(8, y);
+		string saved = Numbers(Board);
+		Call("fileQuit_Click", null, EventArgs.Empty);
+		Assert.True(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "current.sud")));
+		using (frmMain again = new frmMain())
+		{
+			Assert.Equal(saved, Numbers((Board)typeof(frmMain).GetField("Board", Flags).GetValue(again)));
+		}
+	}
+
+	[Fact]
+	public void PauseStopsTheClockAndATapResumes()
+	{
+		Timer clock = (Timer)Field("timerTime");
+		Call("gamePause_Click", null, EventArgs.Empty);
+		Assert.False(clock.Enabled);
+		string numbers = Numbers(Board);
+		Tap(0, 0);
+		Assert.True(clock.Enabled);
+		Assert.Equal(numbers, Numbers(Board));
 	}
 
 	[Fact]
