@@ -145,14 +145,8 @@ Public Class FormTests
         EnterDigit(1, 1, 5)
         AnswerMessageBoxes(Sub() ClickTool(frm.tbPen))
         Assert.False(CBool(Field("busyInputtingPuzzle")))
-        Dim sud As Sudoku = CType(Field("Sud"), Sudoku)
-        Dim answers As String = ""
-        For row As Short = 1 To 9
-            For col As Short = 1 To 9
-                answers &= sud(row, col).Ans.ToString()
-            Next
-        Next
-        Assert.Equal("534678912672195348198342567859761423426853791713924856961537284287419635345286179", answers)
+        Assert.Equal("534678912672195348198342567859761423426853791713924856961537284287419635345286179",
+                     SudokuTests.Answers(CType(Field("Sud"), Sudoku)))
     End Sub
 
     <Fact>

@@ -6,7 +6,7 @@ Imports Xunit
 
 Public Class SudokuTests
 
-    Private Shared Function Answers(ByVal sud As Sudoku) As String
+    Friend Shared Function Answers(ByVal sud As Sudoku) As String
         Dim s As String = ""
         For row As Short = 1 To 9
             For col As Short = 1 To 9
