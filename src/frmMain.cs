@@ -747,38 +747,40 @@ namespace PocketSudoku
 
 		private void CheckCurrentHint()
 		{
-			if (CurrentHint != null)
+			if (CurrentHint != null && IsHintDone(CurrentHint))
 			{
-				bool isFixed = true;
-				foreach (HintAction a in CurrentHint.Actions)
-				{
-					if (a.Type == HintActionType.ClearPencilMark)
-					{
-						if (Board[a.CellPosition.X, a.CellPosition.Y].PencilMarks[a.Number])
-						{
-							isFixed = false;
-							break;
-						}
-					}
-
-					else if (a.Type == HintActionType.SetNumber)
-					{
-						if (Board[a.CellPosition.X, a.CellPosition.Y].Number != a.Number)
-						{
-							isFixed = false;
-							break;
-						}
-					}
-
-				}
-
-				if (isFixed)
-				{
-					CurrentHint = null;
-					Status("");
-					pictureBox1.Invalidate();
-				}
+				CurrentHint = null;
+				Status("");
+				pictureBox1.Invalidate();
 			}
+		}
+
+		// each mark to clear is gone and each number to set is there
+		private bool IsHintDone(Hint hint)
+		{
+			bool isFixed = true;
+			foreach (HintAction a in hint.Actions)
+			{
+				if (a.Type == HintActionType.ClearPencilMark)
+				{
+					if (Board[a.CellPosition.X, a.CellPosition.Y].PencilMarks[a.Number])
+					{
+						isFixed = false;
+						break;
+					}
+				}
+
+				else if (a.Type == HintActionType.SetNumber)
+				{
+					if (Board[a.CellPosition.X, a.CellPosition.Y].Number != a.Number)
+					{
+						isFixed = false;
+						break;
+					}
+				}
+
+			}
+			return isFixed;
 		}
 
 		#region Menu
@@ -1450,10 +1452,11 @@ namespace PocketSudoku
 			TestBoard.HintsEnabled = true;
             TestBoard.Language = Language;
 			TestBoard.Solve();
-			if (TestBoard.Hints.Count > 0)
+			Hint next = TestBoard.Hints.Find(h => !IsHintDone(h));
+			if (next != null)
 			{
                 Board.Game.UsedHints = true;
-				CurrentHint = ((Hint)TestBoard.Hints[0]);
+				CurrentHint = next;
 				SelectedNumbers.Clear();
 				SelectedNumbers.AddRange(CurrentHint.Numbers);
                 ShowSelectedNumbers();

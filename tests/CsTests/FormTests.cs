@@ -171,13 +171,16 @@ public class FormTests : IDisposable
 		}
 	}
 
-	[Fact]
-	public void FollowingEveryHintInAutomaticModeSolvesAHardGame()
+	[Theory]
+	[InlineData("gamePencilMarksAutomatic")]
+	[InlineData("gamePencilMarksManual")]
+	public void FollowingEveryHintSolvesAHardGame(string mode)
 	{
 		Board hard = new Board();
 		hard.Difficulty = Difficulty.Hard;
 		hard.Generate();
 		Open(hard);
+		Call("gamePencilMarks_Click", Field(mode), EventArgs.Empty);
 		// the last number would end the game with the statistics dialog
 		for (int i = 0; i < 200 && EmptyCells() > 1; ++i)
 		{
@@ -187,7 +190,7 @@ public class FormTests : IDisposable
 				Call("SetCurrentNumber", (int)a.Number);
 				if (a.Type == HintActionType.SetNumber)
 					Tap(a.CellPosition.X, a.CellPosition.Y);
-				else
+				else if (Board[a.CellPosition.X, a.CellPosition.Y].PencilMarks[a.Number])
 					Hold(a.CellPosition.X, a.CellPosition.Y);
 			}
 		}
