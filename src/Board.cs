@@ -714,33 +714,35 @@ namespace PocketSudoku
 					}
 					return true;
 				}
-				FileStream fs = new FileStream(fileName, FileMode.Create);
-				BinaryWriter bw = new BinaryWriter(fs);
-				bw.Write("PocketSudoku");
-				bw.Write(SectorWidth);
-				bw.Write(SectorHeight);
-				bw.Write(HasDiagonals);
-				bw.Write(Squiggly);
-				bw.Write(HorizontalNumberSymmetry);
-				bw.Write(VerticalNumberSymmetry);
-				bw.Write((byte)Difficulty);
-				bw.Write((byte)PencilMarkMode);
-				bw.Write(m_Layout);
-				foreach (Cell c in m_Cells)
+				using (FileStream fs = new FileStream(fileName, FileMode.Create))
 				{
-					bw.Write(c.Number);
-					bw.Write(c.Starting);
-					bw.Write(c.Colour);
-					for (int n = 1; n <= Dimension; ++n)
+					BinaryWriter bw = new BinaryWriter(fs);
+					bw.Write("PocketSudoku");
+					bw.Write(SectorWidth);
+					bw.Write(SectorHeight);
+					bw.Write(HasDiagonals);
+					bw.Write(Squiggly);
+					bw.Write(HorizontalNumberSymmetry);
+					bw.Write(VerticalNumberSymmetry);
+					bw.Write((byte)Difficulty);
+					bw.Write((byte)PencilMarkMode);
+					bw.Write(m_Layout);
+					foreach (Cell c in m_Cells)
 					{
-						bw.Write(c.PencilMarks[n]);
+						bw.Write(c.Number);
+						bw.Write(c.Starting);
+						bw.Write(c.Colour);
+						for (int n = 1; n <= Dimension; ++n)
+						{
+							bw.Write(c.PencilMarks[n]);
+						}
 					}
+					bw.Write(Game.UsedHints);
+					bw.Write(Game.Solved);
+					bw.Write(Game.Seconds);
+					bw.Close();
+					fs.Close();
 				}
-				bw.Write(Game.UsedHints);
-				bw.Write(Game.Solved);
-				bw.Write(Game.Seconds);
-				bw.Close();
-				fs.Close();
 			}
 			catch (Exception)
 			{

@@ -152,25 +152,27 @@ namespace PocketSudoku
         //Saves the grid with its type to a file FileName (in pproprietary binary format)
         public bool SaveToFile(string FileName)
         {
-            FileStream fs = new FileStream(FileName, FileMode.Create);
-            BinaryWriter binWriter = new BinaryWriter(fs);
-
-            // Write the grid into file.
-            for (int sx = 0; sx < 9; sx++)
+            using (FileStream fs = new FileStream(FileName, FileMode.Create))
             {
-                for (int sy = 0; sy < 9; sy++)
-                {
-                    binWriter.Write(Grid[sx, sy]);
-                    binWriter.Write(IsOriginal[sx, sy]);
-                }
-            }
-            binWriter.Write((byte)Difficulty);
-            // Store grids always as saved.
-            binWriter.Write(true);
+                BinaryWriter binWriter = new BinaryWriter(fs);
 
-            // Close file.
-            binWriter.Close();
-            fs.Close();
+                // Write the grid into file.
+                for (int sx = 0; sx < 9; sx++)
+                {
+                    for (int sy = 0; sy < 9; sy++)
+                    {
+                        binWriter.Write(Grid[sx, sy]);
+                        binWriter.Write(IsOriginal[sx, sy]);
+                    }
+                }
+                binWriter.Write((byte)Difficulty);
+                // Store grids always as saved.
+                binWriter.Write(true);
+
+                // Close file.
+                binWriter.Close();
+                fs.Close();
+            }
             return true;
         }
 
@@ -180,31 +182,32 @@ namespace PocketSudoku
         {
             PencilMarks = new bool[9, 9, 9];
             // Open file.
-            FileStream fs = new FileStream(FileName, FileMode.Open);
-            BinaryReader binReader = new BinaryReader(fs);
-
-            // Read the grid from file.
-            for (int sx = 0; sx < 9; sx++)
+            using (FileStream fs = new FileStream(FileName, FileMode.Open))
             {
-                for (int sy = 0; sy < 9; sy++)
-                {
-                    Grid[sx, sy] = binReader.ReadSByte();
-                    IsOriginal[sx, sy] = binReader.ReadByte();
-                }
-            }
-            diff = (Difficulty)binReader.ReadByte();
-            Difficulty = diff;
+                BinaryReader binReader = new BinaryReader(fs);
 
-            // Close file.
-            binReader.Close();
-            fs.Close();
+                // Read the grid from file.
+                for (int sx = 0; sx < 9; sx++)
+                {
+                    for (int sy = 0; sy < 9; sy++)
+                    {
+                        Grid[sx, sy] = binReader.ReadSByte();
+                        IsOriginal[sx, sy] = binReader.ReadByte();
+                    }
+                }
+                diff = (Difficulty)binReader.ReadByte();
+                Difficulty = diff;
+
+                // Close file.
+                binReader.Close();
+                fs.Close();
+            }
             return true;
         }
 
         //Save the grid to a text file, one row per line.
         public bool SaveToTextFile(string FileName)
         {
-            PencilMarks = new bool[9, 9, 9];
             // Open the file.
             using (StreamWriter sr = new StreamWriter(FileName))
             {

@@ -72,6 +72,8 @@ namespace PocketSudoku
                         {
                             pnum = _number;
                             set = true;
+                            // a number changed straight to another gives the old one back first
+                            if (oldNumber > 0 && oldNumber != _number) AutoSet(oldNumber, false);
                         }
 
                     AutoSet(pnum, set);

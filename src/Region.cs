@@ -140,8 +140,8 @@ namespace PocketSudoku
 
                         if (c.Row != row) sameLine = false;
                         if (c.Column != column) sameColumn = false;
-                        if (c.Diagonal1 != null && c.Diagonal1 != di1) diag1 = false;
-                        if (c.Diagonal2 != null && c.Diagonal2 != di2) diag2 = false;
+                        if (c.Diagonal1 == null || c.Diagonal1 != di1) diag1 = false;
+                        if (c.Diagonal2 == null || c.Diagonal2 != di2) diag2 = false;
                     }
                 }
                 if (sameColumn == true && sameLine == false)

@@ -19,24 +19,26 @@ namespace PocketSudoku
         {
             try
             {
-                FileStream sw = new FileStream(FileName, FileMode.Create);
-                BinaryWriter bw = new BinaryWriter(sw);
-                bw.Write(Statistics.Count);
-                foreach (Statistics stat in Statistics)
+                using (FileStream sw = new FileStream(FileName, FileMode.Create))
                 {
-                    bw.Write(stat._Name);
-                    bw.Write(stat.Seconds);
-                    bw.Write((byte)stat.Difficulty);
-					bw.Write((byte)stat.PencilMarkMode);
-                    bw.Write(stat.SectorDimensions.Height);
-                    bw.Write(stat.SectorDimensions.Width);
-                    bw.Write(stat.Diagonals);
-                    bw.Write(stat.Squiggly);
-                    bw.Write(stat.UsedHints);
-                    bw.Write(stat.dateTime.ToFileTime());
+                    BinaryWriter bw = new BinaryWriter(sw);
+                    bw.Write(Statistics.Count);
+                    foreach (Statistics stat in Statistics)
+                    {
+                        bw.Write(stat._Name);
+                        bw.Write(stat.Seconds);
+                        bw.Write((byte)stat.Difficulty);
+						bw.Write((byte)stat.PencilMarkMode);
+                        bw.Write(stat.SectorDimensions.Height);
+                        bw.Write(stat.SectorDimensions.Width);
+                        bw.Write(stat.Diagonals);
+                        bw.Write(stat.Squiggly);
+                        bw.Write(stat.UsedHints);
+                        bw.Write(stat.dateTime.ToFileTime());
+                    }
+                    bw.Close();
+                    sw.Close();
                 }
-                bw.Close();
-                sw.Close();
             }
             catch (Exception)
             {
@@ -52,28 +54,30 @@ namespace PocketSudoku
         {
             try
             {
-                FileStream fs = new FileStream(FileName, FileMode.Open);
-                BinaryReader br = new BinaryReader(fs);
-                int count = br.ReadInt32();
-                Statistics.Clear();
-                Statistics.Capacity = count;
-                for (int i = 0; i < count; i++)
+                using (FileStream fs = new FileStream(FileName, FileMode.Open))
                 {
-					Statistics s = new Statistics();
-                    s._Name = br.ReadChars(32);
-                    s.Seconds = br.ReadUInt32();
-                    s.Difficulty = (Difficulty)br.ReadByte();
-                    s.PencilMarkMode = (PencilMarkMode)br.ReadByte();
-                    s.SectorDimensions.Height = br.ReadByte();
-                    s.SectorDimensions.Width = br.ReadByte();
-                    s.Diagonals = br.ReadBoolean();
-                    s.Squiggly = br.ReadBoolean();
-                    s.UsedHints = br.ReadBoolean();
-                    s.dateTime = DateTime.FromFileTime(br.ReadInt64());
-                    Statistics.Add(s);
+                    BinaryReader br = new BinaryReader(fs);
+                    int count = br.ReadInt32();
+                    Statistics.Clear();
+                    Statistics.Capacity = count;
+                    for (int i = 0; i < count; i++)
+                    {
+						Statistics s = new Statistics();
+                        s._Name = br.ReadChars(32);
+                        s.Seconds = br.ReadUInt32();
+                        s.Difficulty = (Difficulty)br.ReadByte();
+                        s.PencilMarkMode = (PencilMarkMode)br.ReadByte();
+                        s.SectorDimensions.Height = br.ReadByte();
+                        s.SectorDimensions.Width = br.ReadByte();
+                        s.Diagonals = br.ReadBoolean();
+                        s.Squiggly = br.ReadBoolean();
+                        s.UsedHints = br.ReadBoolean();
+                        s.dateTime = DateTime.FromFileTime(br.ReadInt64());
+                        Statistics.Add(s);
+                    }
+                    br.Close();
+                    fs.Close();
                 }
-                br.Close();
-                fs.Close();
             }
             catch (Exception)
             {

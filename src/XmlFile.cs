@@ -145,7 +145,7 @@ namespace PocketSudoku
 							case XmlNodeType.Text:
 								StringBuilder sb = new StringBuilder(reader.Value);
 								sb.Replace("\n", "\r\n");
-								m_Dictionary.Add(name, sb.ToString());
+								m_Dictionary[name] = sb.ToString();
 								break;
 						}
 					}

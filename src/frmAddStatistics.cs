@@ -86,9 +86,11 @@ namespace PocketSudoku
 
 		public static string GetName(string[] names, Statistics stat, XmlFile language)
 		{
-			frmAddStatistics f = new frmAddStatistics(names, stat, language);
-			f.ShowDialog();
-			return f.cboName.Text;
+			using (frmAddStatistics f = new frmAddStatistics(names, stat, language))
+			{
+				f.ShowDialog();
+				return f.cboName.Text;
+			}
 		}
 
 		private void txtName_KeyUp(object sender, KeyEventArgs e)

@@ -145,10 +145,13 @@ namespace PocketSudoku
 
 		public static ClearTypeAction Display(XmlFile language)
 		{
-			frmClearType dlg = new frmClearType(language);
-			dlg.ShowDialog();
+			using (frmClearType dlg = new frmClearType(language))
+			{
+				dlg.ShowDialog();
+				dlg.pictureBox1.Image.Dispose();
 
-			return dlg.GetAnswer();
+				return dlg.GetAnswer();
+			}
 		}
 
 		#endregion

@@ -306,6 +306,7 @@ namespace PocketSudoku
                     {
                         gfx.FillRectangle(brush, (int)(cell.X * cells_width), (int)(cell.Y * cells_height), (int)cells_width, (int)cells_height);
                     }
+                    brush.Dispose();
                 }
             }
 
@@ -336,7 +337,8 @@ namespace PocketSudoku
 
                         if (c != Color.Transparent)
                         {
-                            gfx.FillRectangle(new SolidBrush(c), (int)(i * cells_width), (int)(j * cells_height), (int)cells_width, (int)cells_height);
+                            using (SolidBrush brush = new SolidBrush(c))
+                                gfx.FillRectangle(brush, (int)(i * cells_width), (int)(j * cells_height), (int)cells_width, (int)cells_height);
                         }
                     }
                 }
@@ -422,9 +424,16 @@ namespace PocketSudoku
 
                         // Draw the cached image of pencil marks
                         gfx.DrawImage(image, new Rectangle((int)(i * cells_width), (int)(j * cells_height) + 1, image.Width, image.Height), 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, transparentEdgesAttribute);
+                        // only the images of one selected number are kept in the cache
+                        if (SelectedNumbers.Count != 1) image.Dispose();
                     }
                 }
             }
+
+            black.Dispose(); gray.Dispose();
+            blackBrush.Dispose(); blueBrush.Dispose(); redBrush.Dispose();
+            fnt.Dispose(); fnt2.Dispose(); fnt3.Dispose(); fnt4.Dispose();
+            transparentEdgesAttribute.Dispose();
         }
 
         private Bitmap GetPencilImage(byte i, byte j, float cellSideX, float cellSideY, Font fontPencil, Font fontPencilBold, SolidBrush brushBlack, SolidBrush brushPencil)
@@ -509,15 +518,19 @@ namespace PocketSudoku
 
             if (Paused)
             {
-                bfgfx.FillRectangle(new SolidBrush(Color.White), pictureBox1.ClientRectangle);
-                TextCenter(Language["Paused"], bfgfx,
-                    new Font("Arial", pictureBox1.ClientSize.Width / 10, FontStyle.Bold), new SolidBrush(Color.Black),
-                    pictureBox1.ClientSize.Width / 2, pictureBox1.ClientSize.Height / 2);
+                using (SolidBrush white = new SolidBrush(Color.White), black = new SolidBrush(Color.Black))
+                using (Font font = new Font("Arial", pictureBox1.ClientSize.Width / 10, FontStyle.Bold))
+                {
+                    bfgfx.FillRectangle(white, pictureBox1.ClientRectangle);
+                    TextCenter(Language["Paused"], bfgfx, font, black,
+                        pictureBox1.ClientSize.Width / 2, pictureBox1.ClientSize.Height / 2);
+                }
             }
             else
             {
                 DrawGrid(bfgfx);
             }
+            bfgfx.Dispose();
 
             e.Graphics.DrawImage(backBuffer, 0, 0);
         }
@@ -1029,6 +1042,8 @@ namespace PocketSudoku
 			if (threadGenerate != null)
 			{
 				threadGenerate.Abort();
+				// the old thread uses nextBoard and NewBoardReady until it has ended
+				threadGenerate.Join();
 			}
 
 			threadGenerate = new System.Threading.Thread(new ThreadStart(this.threadGenerateProc));
@@ -1560,8 +1575,10 @@ namespace PocketSudoku
         private void fileStatistics_Click(object sender, System.EventArgs e)
         {
             IsInternalDeactivate = true;
-            frmStatistics s = new frmStatistics(AppPath + "statistics", Language);
-            s.ShowDialog();
+            using (frmStatistics s = new frmStatistics(AppPath + "statistics", Language))
+            {
+                s.ShowDialog();
+            }
         }
 
         private void frmMain_Activated(object sender, System.EventArgs e)

@@ -37,12 +37,13 @@ namespace PocketSudoku
 
         public static string Display( XmlFile lang, TimeSpan time )
         {
-            frmNewHighScore form = new frmNewHighScore( lang, time );
+            using( frmNewHighScore form = new frmNewHighScore( lang, time ) )
+            {
+                form.ShowDialog( );
+                form.SaveList( );
 
-            form.ShowDialog( );
-            form.SaveList( );
-
-            return form.GetName( );
+                return form.GetName( );
+            }
         }
 
         private void SaveList( )

@@ -279,10 +279,12 @@ namespace PocketSudoku
 
 		public static void Display(Settings settings, XmlFile language)
 		{
-			frmPreferences f = new frmPreferences(language);
-			f.SetSettings(settings);
-			f.ShowDialog();
-			f.GetSettings(settings);
+			using (frmPreferences f = new frmPreferences(language))
+			{
+				f.SetSettings(settings);
+				f.ShowDialog();
+				f.GetSettings(settings);
+			}
 		}
 
         public frmPreferences(XmlFile language)

@@ -574,6 +574,8 @@ namespace PocketSudoku
 
 			#region List
 
+			for (int i = tabList.Controls.Count - 1; i >= 0; i--)
+				tabList.Controls[i].Dispose();
 			tabList.Controls.Clear();
 
 			int nTop = 0;

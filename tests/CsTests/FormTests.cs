@@ -208,6 +208,9 @@ public class FormTests : IDisposable
 		Call("SetCurrentNumber", 5);
 		Tap(0, 0);
 		Assert.False(Board[8, 0].PencilMarks[5]);
+		Board[0, 0].Number = 6;
+		Assert.True(Board[8, 0].PencilMarks[5]);
+		Assert.False(Board[8, 0].PencilMarks[6]);
 		Hold(0, 0);
 		Assert.Equal(0, Board[0, 0].Number);
 		Assert.Equal(9, Board[0, 0].PencilMarks.GetList().Length);
