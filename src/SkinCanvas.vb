@@ -121,7 +121,7 @@ Public Class SkinCanvas
     End Sub
 
     Public Function XML() As String
-        Dim s As String = "<Canvas name='" & pName & "' size='" & XMLFunctions.SizeToString(pSize) & "'"
+        Dim s As String = "<Canvas name='" & Security.SecurityElement.Escape(pName) & "' size='" & XMLFunctions.SizeToString(pSize) & "'"
         s &= " backcolor='" & XMLFunctions.ColorToString(pBackColor) & "'"
         If Not pSourceRect.IsEmpty Then
             s &= " sourcerect='" & XMLFunctions.RectToString(pSourceRect) & "'"

@@ -187,11 +187,12 @@ Public Class SkinCell
         pUseImages = XMLFunctions.GetBoolAttrib(node, "useimages")
         pUseFixedImages = XMLFunctions.GetBoolAttrib(node, "usefixedimages")
         pUseImagesPossib = XMLFunctions.GetBoolAttrib(node, "useimagespossib")
-        Dim e As XmlElement
-        ' Every child of Cells must be an element, since the loop variable is XmlElement. The
-        ' lists are chosen by their name attribute, not the element name. If two children share a
-        ' name, the last one wins.
+        Dim e As XmlNode
+        ' Children that are not elements, such as comments, are passed over. The lists are chosen
+        ' by their name attribute, not the element name. If two children share a name, the last
+        ' one wins.
         For Each e In node.ChildNodes
+            If Not TypeOf e Is XmlElement Then Continue For
             If XMLFunctions.GetAttrib(e, "name") = "Numbers" Then
                 pNumberImages = New SkinImageList(skin, e)
             End If
@@ -204,7 +205,8 @@ Public Class SkinCell
 
     ''' <summary>
     ''' All colours, the size, useimages and usefixedimages are always written. useimagespossib
-    ''' appears only when True. Each image list goes on its own line.
+    ''' appears only when True, and each font only when it is not the default. Each image list
+    ''' goes on its own line.
     ''' </summary>
     Public Function XML() As String
         Dim s As String = "<Cells backcolor='" & XMLFunctions.ColorToString(pBackColor) & "' inputcolor='" & XMLFunctions.ColorToString(pInputColor) & "'"
@@ -214,6 +216,8 @@ Public Class SkinCell
         s &= " size='" & pSize.ToString & "'"
         If pUseImagesPossib Then s &= " useimagespossib='True'"
         s &= " useimages='" & pUseImages.ToString & "' usefixedimages='" & pUseFixedImages.ToString & "'>"
+        If Not pTxtFont Is defaultTxtFont Then s &= "<textfont fontname='" & pTxtFont.Name & "' fontsize='" & pTxtFont.Size.ToString() & "' fontstyle='" & pTxtFont.Style.ToString() & "'/>"
+        If Not pPossibFont Is defaultPossibFont Then s &= "<possibfont fontname='" & pPossibFont.Name & "' fontsize='" & pPossibFont.Size.ToString() & "' fontstyle='" & pPossibFont.Style.ToString() & "'/>"
         If Not pNumberImages Is Nothing Then s &= vbCrLf & pNumberImages.XML
         If Not pFixedNumberImages Is Nothing Then s &= vbCrLf & pFixedNumberImages.XML
         Return s & vbCrLf & "</Cells>"

@@ -352,8 +352,10 @@ Public Class Sudoku
 
         Try
             file = New System.IO.StreamWriter(fname, False)
-            file.Write(XML())
-            file.Close()
+            Using file
+                file.Write(XML())
+                file.Close()
+            End Using
         Catch e As Exception
             ' The original exception is replaced, so the message names only the file.
             Throw New ApplicationException( _

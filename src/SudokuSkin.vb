@@ -224,7 +224,7 @@ Public Class SudokuSkin
     ''' <summary>
     ''' Cuts srcRect out of the canvas bitmap, or out of srcBitmap if one is given, and scales it to
     ''' width x height. A zero width or height means use the size of srcRect. A zero result width
-    ''' returns Nothing.
+    ''' returns Nothing. makeTransparent leaves out the colour of the top-left pixel of srcRect.
     ''' </summary>
     Friend Function GetBitmap(ByVal srcRect As Rectangle, Optional ByVal srcBitmap As Bitmap = Nothing, Optional ByVal width As Int16 = 0, Optional ByVal height As Int16 = 0, Optional ByVal makeTransparent As Boolean = False) As Bitmap
         If srcBitmap Is Nothing Then srcBitmap = pCanvasBitmap
@@ -237,18 +237,21 @@ Public Class SudokuSkin
         Dim destRect As New Rectangle(0, 0, width, height)
         Dim imgatts As New Drawing.Imaging.ImageAttributes
         If makeTransparent Then
-            Dim newcolor As Color = bmdest.GetPixel(1, 1)
+            Dim newcolor As Color = srcBitmap.GetPixel(srcRect.X, srcRect.Y)
             imgatts.SetColorKey(newcolor, newcolor)
             g.DrawImage(srcBitmap, destRect, srcRect.X, srcRect.Y, srcRect.Width, srcRect.Height, GraphicsUnit.Pixel, imgatts)
         Else
             g.DrawImage(srcBitmap, destRect, srcRect, GraphicsUnit.Pixel)
         End If
+        g.Dispose()
+        imgatts.Dispose()
         Return bmdest
     End Function
 
     Friend Function XML() As String
         ' Built with single quotes, which are all turned into double quotes at the end.
-        Dim s As String = "<SudokuSkin><SourceImage src='" & pCanvasFile & "'/>"
+        Dim s As String = "<SudokuSkin><CanvasImage src='" & Security.SecurityElement.Escape(pCanvasFile) & "'/>"
+        If pTransFile.Length > 0 Then s &= "<TransImage src='" & Security.SecurityElement.Escape(pTransFile) & "' transcolor='" & XMLFunctions.ColorToString(pTransColor) & "'/>"
         s &= "<Canvases>" & pCanvas.XML & "</Canvases>"
         s &= "</SudokuSkin>"
         Dim s2 As String = s.Replace("'", """")

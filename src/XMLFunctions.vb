@@ -9,7 +9,7 @@ Inherits System.Collections.CollectionBase
 
     Public Sub New(ByVal skin As SudokuSkin, ByVal node As System.Xml.XmlElement)
         Dim img As SkinImage
-        Dim subnode As Xml.XmlElement
+        Dim subnode As Xml.XmlNode
 
         baseSkin = skin
         If node.HasAttribute("name") Then pName = node.GetAttribute("name")
@@ -18,9 +18,10 @@ Inherits System.Collections.CollectionBase
         Dim pt As Point = XMLFunctions.GetPointAttrib(node, "imagesize")
         pImageSize = New Size(pt.X, pt.Y)
         Dim sourcerect As Rectangle
-        ' Each child node adds one image in document order, so an image's index matches its
-        ' position in the XML.
+        ' Each child element adds one image in document order, so an image's index matches its
+        ' position among them.
         For Each subnode In node.ChildNodes
+            If Not TypeOf subnode Is Xml.XmlElement Then Continue For
             img = New SkinImage(Me, subnode)
             sourcerect = XMLFunctions.GetRectAttrib(subnode, "sourcerect")
             ' Width and height are passed as Short and must fit in that range.
@@ -99,13 +100,13 @@ Inherits System.Collections.CollectionBase
         If Count = 0 Then
             Return "<ImageList/>"
         Else
-            strXML = strXML & "<ImageList name='" & pName & "' imagesize='" & XMLFunctions.SizeToString(pImageSize) & "'>"
+            strXML = strXML & "<ImageList name='" & Security.SecurityElement.Escape(pName) & "' imagesize='" & XMLFunctions.SizeToString(pImageSize) & "'>"
             Dim img As SkinImage
             For Each img In List
                 strXML += "<image"
                 ' The name is written only when it is not empty. The source rectangle is written
                 ' only when its width is positive.
-                If img.Name.Length Then strXML += " name='" & img.Name & "'"
+                If img.Name.Length Then strXML += " name='" & Security.SecurityElement.Escape(img.Name) & "'"
                 If img.SourceRect.Width > 0 Then strXML += " sourcerect='" & XMLFunctions.RectToString(img.SourceRect) & "'"
                 strXML += "/>"
             Next
@@ -172,6 +173,7 @@ Inherits SkinComponent
         strXML = strXML & " hilitecolor='" & XMLFunctions.ColorToString(pHiLiteColor) & "'"
         strXML = strXML & " useimages='" & pUseImages.ToString() & "'"
         strXML = strXML & ">"
+        If Not pFont Is defaultFont Then strXML = strXML & "<font fontname='" & pFont.Name & "' fontsize='" & pFont.Size.ToString() & "' fontstyle='" & pFont.Style.ToString() & "'/>"
         Return strXML & vbCrLf & "</InputPanel>"
     End Function
 
@@ -241,7 +243,12 @@ Inherits SkinComponent
     Public Function XML() As String
         Dim strXML As String
         strXML = "<Timer " & XMLAttribs()
-        strXML = strXML & "/>"
+        If Not pFont Is defaultFont Then
+            strXML = strXML & "><font fontname='" & pFont.Name & "' fontsize='" & pFont.Size.ToString() & "' fontstyle='" & pFont.Style.ToString() & "'/>"
+            strXML = strXML + "</Timer>"
+        Else
+            strXML = strXML & "/>"
+        End If
         Return strXML
     End Function
 End Class

@@ -29,9 +29,14 @@ Public Class frmSkinProps
         LoadSkin("Classic")
 
     End Sub
+    Private Sub frmSkinProps_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        bmSwatch.Dispose()
+    End Sub
     Private Sub picSwatch_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picSwatch.MouseUp
         ' A swatch click only recolours the box that currently holds focus.
         If (focusObj Is Nothing) Then Exit Sub
+        ' A press that ends outside the swatch picks no colour.
+        If e.X < 0 Or e.Y < 0 Or e.X >= bmSwatch.Width Or e.Y >= bmSwatch.Height Then Exit Sub
         Dim newColor As Color
         newColor = bmSwatch.GetPixel(e.X, e.Y)
         ' Swatch pixels of 255,251,255 are stored as pure white, 255,255,255.

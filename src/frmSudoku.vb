@@ -428,6 +428,8 @@ Public Class frmSudoku
         Timer.Interval = 1000
         Timer.Enabled = True
         If Not Sud.GenerateNew(difficulty, seed) Then
+            busyGeneratingPuzzle = False
+            Timer.Enabled = False
             MsgBox("Problem generating puzzle - please try again")
             Exit Sub
         End If
@@ -1386,8 +1388,9 @@ Public Class frmSudoku
             If s = "" Then s = "Classic"
             ApplySkin(s)
         Catch ex As Exception
-            'Ignore errors
+            ' A malformed file keeps the defaults; the Classic skin is applied below.
         End Try
+        If cellSkin Is Nothing Then ApplySkin("Classic")
     End Sub
 
     Private Sub SavePreferences()

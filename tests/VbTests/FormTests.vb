@@ -214,6 +214,21 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub MalformedPreferencesStartWithTheClassicSkin()
+        Dim prefs As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Prefs.xml")
+        File.WriteAllText(prefs, "<SudokuPrefs><Skin>Classic")
+        Try
+            Using again As New frmSudoku()
+                again.Show()
+                again.mnuNew0.PerformClick()
+                Assert.NotNull(Field("cellSkin", again))
+            End Using
+        Finally
+            File.Delete(prefs)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SolveOneCellAddsPenaltyOnlyWhenItSolvesOne()
         Dim sud As Sudoku = CType(Field("Sud"), Sudoku)
         frm.mnuSolveOne.PerformClick()

@@ -31,6 +31,31 @@ Public Class SudokuTests
     End Sub
 
     <Fact>
+    Public Sub AdvancedPuzzleKeepsNoGivenPairThatDeductionCanDoWithout()
+        ' Every pair of givens in rows 1 to 4 has been tried for removal, so taking one away now
+        ' leaves a grid that deduction alone cannot fill.
+        For seed As Long = 1 To 10
+            Dim sud As New Sudoku
+            Assert.True(sud.GenerateNew(0, seed * 10 + 2))
+            For row As Short = 1 To 4
+                For col As Short = 1 To 9
+                    If sud(row, col).Fixed Then
+                        Dim cell As SudCell = sud(row, col), partner As SudCell = sud(CShort(10 - row), CShort(10 - col))
+                        cell.Fixed = False
+                        partner.Fixed = False
+                        sud.ClearDerivedCells()
+                        Assert.False(sud.SolveKnown(), "seed " & seed & " row " & row & " col " & col)
+                        cell.Fixed = True
+                        partner.Fixed = True
+                        cell.Value = cell.Ans
+                        partner.Value = partner.Ans
+                    End If
+                Next
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SamePuzzleNumberGivesSameGrid()
         Dim first As New Sudoku, second As New Sudoku
         first.GenerateNew(0, 4441)
