@@ -340,7 +340,7 @@ Public Class frmSudoku
             Else
                 If paintRed Then txtBrush.Color = Color.Red
             End If
-            gr.DrawString(s, cellSkin.TxtFont, txtBrush, col + 2 + 5, row + 2 - 1)
+            gr.DrawString(s, cellSkin.TxtFont, txtBrush, col + TEXT_OFFSET + 5, row + TEXT_OFFSET - 1)
         End If
         If updateGridImage Then picGrid.Image = bm
     End Sub
@@ -737,7 +737,7 @@ Public Class frmSudoku
         Dim entry As String = InputBox("Enter Puzzle #", "Puzzle Number", "", 20, 100)
         If entry = "" Then Return
         If Not IsNumeric(entry) Then
-            MsgBox("Number must be numeric", 48)
+            MsgBox("Number must be numeric", MsgBoxStyle.Exclamation)
         Else
             NewPuzzle(0, CType(entry, Long))
         End If
@@ -755,7 +755,7 @@ Public Class frmSudoku
         If System.IO.File.Exists(autoPuzzleFile) Then
             LoadPuzzle(autoPuzzleFile)
         Else
-            MsgBox("No puzzle has been saved by Quick Save", 64)
+            MsgBox("No puzzle has been saved by Quick Save", MsgBoxStyle.Information)
         End If
     End Sub
 
@@ -774,7 +774,7 @@ Public Class frmSudoku
     End Sub
 
     Private Sub mnuClearAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClearAll.Click
-        Dim x As MsgBoxResult = MsgBox("Are you sure you wish to clear input?", 36)
+        Dim x As MsgBoxResult = MsgBox("Are you sure you wish to clear input?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
         If x <> MsgBoxResult.Yes Then Exit Sub
         Sud.ClearDerivedCells()
         undoStack.Clear()
@@ -952,7 +952,7 @@ Public Class frmSudoku
         Dim s As String = "Pocket Sudoku Release " & RELEASE & vbCrLf
         s &= "(c) 2005 GALDEVIO Software" & vbCrLf
         s &= SUPPLIER
-        MsgBox(s, 64)
+        MsgBox(s, MsgBoxStyle.Information)
     End Sub
 
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
@@ -1047,9 +1047,7 @@ Public Class frmSudoku
                 Loop While cel.Fixed
                 HighlightCell(cel)
             Case Keys.D1 To Keys.D9
-                ' Keys.D1 to Keys.D9 are codes 49 to 57, so subtracting 48 gives the digits 1 to
-                ' 9.
-                SetCellValue(CType(e.KeyCode - 48, Short))
+                SetCellValue(CType(e.KeyCode - Keys.D0, Short))
             Case Keys.Delete, Keys.Space, Keys.Back
                 SetCellValue(0)
         End Select
@@ -1164,7 +1162,7 @@ Public Class frmSudoku
 
     Private Sub ValidateInputPuzzle()
         Dim alwaysTime As Boolean = True
-        Dim i As MsgBoxResult = MsgBox("Finished Entering Puzzle?", 36)
+        Dim i As MsgBoxResult = MsgBox("Finished Entering Puzzle?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
 
         If i <> MsgBoxResult.Yes Then Exit Sub
         Sud.SolveKnown()
@@ -1173,7 +1171,7 @@ Public Class frmSudoku
         If Sud.KnownCells < 81 Then Sud.SolveWithGuess()
         If Sud.KnownCells = 81 AndAlso Sud.CheckSolution Then
             HighlightCell(currCell, True)
-            MsgBox("Puzzle has been validated! Ready to solve", 64)
+            MsgBox("Puzzle has been validated! Ready to solve", MsgBoxStyle.Information)
             busyInputtingPuzzle = False
             busySolvingPuzzle = True
             labMessage.Text = ""
@@ -1196,7 +1194,7 @@ Public Class frmSudoku
             ' The penalty is above 900, so manually entered puzzles never enter the statistics.
             penaltyTime = 1000
         Else
-            MsgBox("Puzzle does not appear to be valid", 48)
+            MsgBox("Puzzle does not appear to be valid", MsgBoxStyle.Exclamation)
         End If
         ' This runs whether validation succeeded or failed.
         Sud.ClearDerivedCells()
@@ -1355,7 +1353,7 @@ Public Class frmSudoku
             mnuSkins.MenuItems.Add(item)
         Catch e As Exception
             ' The app cannot run without a Skins folder, so it exits.
-            MsgBox("Error: No skins found", 16)
+            MsgBox("Error: No skins found", MsgBoxStyle.Critical)
             Application.Exit()
         End Try
     End Sub
@@ -1428,13 +1426,13 @@ Public Class frmSudoku
         statDoc.XmlResolver = Nothing
         fileName = appPath & "\Stats.xml"
         If Not System.IO.File.Exists(fileName) Then
-            MsgBox("No statistics accumulated yet", 64)
+            MsgBox("No statistics accumulated yet", MsgBoxStyle.Information)
             Exit Sub
         End If
         Try
             statDoc.Load(fileName)
         Catch ex As Exception
-            MsgBox(ex.Message, 48)
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Exit Sub
         End Try
         fnt = New Font("Arial", 10, FontStyle.Bold)
@@ -1487,7 +1485,7 @@ Public Class frmSudoku
             Try
                 statDoc.LoadXml(s)
             Catch ex2 As Exception
-                MsgBox("Error updating statistics", 48)
+                MsgBox("Error updating statistics", MsgBoxStyle.Exclamation)
                 Exit Sub
             End Try
         End Try
