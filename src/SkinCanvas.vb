@@ -127,15 +127,12 @@ Public Class SkinCanvas
             s &= " sourcerect='" & XMLFunctions.RectToString(pSourceRect) & "'"
         End If
         s &= ">" & pGrid.XML() & pInputPanel.XML & pMessage.XML
-        Dim s2 As String = pPauseMess.XML
         ' Both extra messages serialise as Message elements. Renaming them here must match the
         ' names New looks up, or they would not be found on reload.
-        s &= s2.Replace("Message", "PauseMessage")
-        s2 = pCongratMess.XML()
-        s &= s2.Replace("Message", "CongratMessage")
+        s &= pPauseMess.XML.Replace("Message", "PauseMessage")
+        s &= pCongratMess.XML().Replace("Message", "CongratMessage")
         s &= pTimer.XML & "</Canvas>"
-        Dim s1 As String = s.Replace("'", """")
-        Return s1
+        Return s.Replace("'", """")
     End Function
 
 End Class

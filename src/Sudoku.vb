@@ -579,7 +579,7 @@ Public Class Sudoku
                 For i = 0 To s.Length - 1
                     number = CType(s.Substring(i, 1), Char)
                     If Not PossibleInBlock(cell, number) Then
-                        cell.Possible = CType(number, String)
+                        cell.Possible = number
                         If firstKnownCell Is Nothing Then
                             firstKnownCell = cell
                             firstKnownDomain = Domain.Block
@@ -587,7 +587,7 @@ Public Class Sudoku
                         Exit For
                     End If
                     If Not PossibleInRow(cell, number) Then
-                        cell.Possible = CType(number, String)
+                        cell.Possible = number
                         If firstKnownCell Is Nothing Then
                             firstKnownCell = cell
                             firstKnownDomain = Domain.Row
@@ -595,7 +595,7 @@ Public Class Sudoku
                         Exit For
                     End If
                     If Not PossibleInCol(cell, number) Then
-                        cell.Possible = CType(number, String)
+                        cell.Possible = number
                         If firstKnownCell Is Nothing Then
                             firstKnownCell = cell
                             firstKnownDomain = Domain.Column
@@ -629,12 +629,10 @@ Public Class Sudoku
                 cell = pPuzzle(row, col)
                 If cell.Possible = s Then Continue For
                 If cell.Possible.IndexOf(num1) >= 0 Then
-                    cell.Possible = cell.Possible.Replace(num1, _
-                     CType("", String))
+                    cell.Possible = cell.Possible.Replace(num1, "")
                 End If
                 If cell.Possible.IndexOf(num2) >= 0 Then
-                    cell.Possible = cell.Possible.Replace(num2, _
-                     CType("", String))
+                    cell.Possible = cell.Possible.Replace(num2, "")
                 End If
             Next
         Next
@@ -648,12 +646,10 @@ Public Class Sudoku
                 cell = pPuzzle(row, col)
                 If cell.Possible = s Then Continue For
                 If cell.Possible.IndexOf(num1) >= 0 Then
-                    cell.Possible = cell.Possible.Replace(num1, _
-                     CType("", String))
+                    cell.Possible = cell.Possible.Replace(num1, "")
                 End If
                 If cell.Possible.IndexOf(num2) >= 0 Then
-                    cell.Possible = cell.Possible.Replace(num2, _
-                     CType("", String))
+                    cell.Possible = cell.Possible.Replace(num2, "")
                 End If
             Next
         Next

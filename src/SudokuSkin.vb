@@ -232,7 +232,7 @@ Public Class SudokuSkin
         If width = 0 Then width = CType(srcRect.Width, Int16)
         If height = 0 Then height = CType(srcRect.Height, Int16)
         If width = 0 Then Return Nothing
-        Dim bmdest As New Bitmap(CType(width, Int32), CInt(height))
+        Dim bmdest As New Bitmap(width, height)
         Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmdest)
         Dim destRect As New Rectangle(0, 0, width, height)
         Dim imgatts As New Drawing.Imaging.ImageAttributes
@@ -254,8 +254,7 @@ Public Class SudokuSkin
         If pTransFile.Length > 0 Then s &= "<TransImage src='" & Security.SecurityElement.Escape(pTransFile) & "' transcolor='" & XMLFunctions.ColorToString(pTransColor) & "'/>"
         s &= "<Canvases>" & pCanvas.XML & "</Canvases>"
         s &= "</SudokuSkin>"
-        Dim s2 As String = s.Replace("'", """")
-        Return s2
+        Return s.Replace("'", """")
     End Function
 
 End Class

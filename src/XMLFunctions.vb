@@ -323,9 +323,8 @@ Public Class XMLFunctions
         Dim newbase As System.Xml.XmlNode = BaseNode
         Dim found As Boolean
         Dim subnode As System.Xml.XmlNode
-        Dim nodexpath As String = path
         Dim depth As Short
-        Dim parts() As String = nodexpath.Split(SLASH)
+        Dim parts() As String = path.Split(SLASH)
         depth = parts.GetUpperBound(0)
         If path.EndsWith("/") Then depth -= 1
         For i = 0 To depth

@@ -293,8 +293,8 @@ Public Class frmSudoku
             ' Each pencil mark d sits in a 3x3 sub-grid of 8-pixel squares inside the cell. For
             ' example, digit 5 gives j = 4, so it is drawn at (col + 8, row + 8). Possible must
             ' hold only the characters 1 to 9, because each one is converted to a number.
-            s = cell.Possible : Dim i, k, x, y, h As Short
-            h = CType(8, Short)
+            s = cell.Possible : Dim i, x, y, h As Short
+            h = 8
             Dim q, r As Rectangle
             If cellSkin.UseImagesPossib Then
                 Dim s1 As Short
@@ -867,7 +867,7 @@ Public Class frmSudoku
             cel.Possible = ""
             PaintCell(cel, True)
             HighlightCell(cel)
-            Dim s1 As String = "Cell in row " & CType(cel.Row, String) & " col " & CType(cel.Col, String) & " is "
+            Dim s1 As String = "Cell in row " & cel.Row & " col " & cel.Col & " is "
             If cellSkin.UseImages Then
                 cell = cell.Replace("column", "col")
                 Dim s2 As String = cellSkin.NumberImages(Sud.ClueCell.Ans - 1).Name
@@ -1229,7 +1229,7 @@ Public Class frmSudoku
             Else
                 gr.DrawLine(penBlue, x1, y1, x1, y1 + 70)
             End If
-            x1 += CType(25, Short)
+            x1 += 25
         Next
         gr.DrawLine(penGray, x1 - 24, y1 + 2, x1 - 24, y1 + 71)
         s = "POCKET"
@@ -1237,14 +1237,14 @@ Public Class frmSudoku
         x1 = 12
         For i = 0 To 5
             gr.DrawString(s.Substring(i, 1), fnt, txtBrush, x1, y1)
-            x1 += CType(25, Short)
+            x1 += 25
         Next
         s = "SUDOKU"
         y1 = 110
         x1 = 87
         For i = 0 To 5
             gr.DrawString(s.Substring(i, 1), fnt, txtBrush, x1, y1)
-            x1 += CType(25, Short)
+            x1 += 25
         Next
         fnt = New Font("Tahoma", 9, FontStyle.Regular)
         s = "Release " & RELEASE
@@ -1275,8 +1275,8 @@ Public Class frmSudoku
         sec = CType(sec Mod 60, Long)
         hours = CType(Int(min / 60), Short)
         min = CType(min Mod 60, Long)
-        labSeconds.Text = CType(sec, Short).ToString("00")
-        s = CType(hours, Short).ToString("00") & ":" & CType(min, Short).ToString("00") & ":"
+        labSeconds.Text = sec.ToString("00")
+        s = hours.ToString("00") & ":" & min.ToString("00") & ":"
         If s <> labClock.Text Then labClock.Text = s
         Application.DoEvents()
     End Sub
@@ -1315,7 +1315,7 @@ Public Class frmSudoku
                     grInput.DrawImage(imgTools.Images(5), rect, 0, 0, 16, 16, GraphicsUnit.Pixel, attribs)
                 End If
             End If
-            x += CType(24, Short)
+            x += 24
         Next
         ' The bitmap is new, so the active number's outline must be drawn again.
         If activeNumberMode Then SetNewActiveNumber(activeNumber)
@@ -1449,7 +1449,7 @@ Public Class frmSudoku
         fnt = New Font("Arial", 10, FontStyle.Regular)
         ' Each level's row is 40 pixels below the previous one, starting at y = 70.
         For Each attrib In statDoc.DocumentElement.ChildNodes
-            y += CType(40, Short)
+            y += 40
             gr.DrawString(XMLFunctions.GetAttrib(attrib, "level"), fnt, txtBrush, 8, y)
             gr.DrawString(XMLFunctions.GetNumAttrib(attrib, "played").ToString("00"), fnt, txtBrush, 92, y)
             gr.DrawString(FormatTime(XMLFunctions.GetNumAttrib(attrib, "averagetime")), fnt, txtBrush, 120, y)
@@ -1479,7 +1479,7 @@ Public Class frmSudoku
             'Stats file does not exist - create it
             Dim s As String = "<SudokuStats>"
             For i As Sudoku.level = Sudoku.level.Beginner To Sudoku.level.Supreme
-                s &= vbCrLf & "  <Stat level=" & DQ & CType(i, Sudoku.level).ToString & DQ & "/>"
+                s &= vbCrLf & "  <Stat level=" & DQ & i.ToString & DQ & "/>"
             Next
             s &= vbCrLf & "</SudokuStats>"
             Try
@@ -1490,7 +1490,7 @@ Public Class frmSudoku
             End Try
         End Try
         For Each attrib As XmlElement In statDoc.DocumentElement.ChildNodes
-            If attrib.GetAttribute("level") = CType(Sud.Difficulty, Sudoku.level).ToString Then
+            If attrib.GetAttribute("level") = Sud.Difficulty.ToString Then
                 Dim played As Short = XMLFunctions.GetNumAttrib(attrib, "played")
                 Dim avgeTime As Integer = XMLFunctions.GetNumAttrib(attrib, "averagetime")
                 Dim bestTime As Integer = XMLFunctions.GetNumAttrib(attrib, "besttime")
