@@ -91,7 +91,7 @@ Public Class Sudoku
     Public Function CheckSolution() As Boolean
 
         Dim block As Short
-        Dim col As Short
+        Dim index As Short
 
         If CheckValues() Then
             Return True
@@ -101,21 +101,21 @@ Public Class Sudoku
             Return False
         End If
 
-        ' The outer variable serves as the digit: every digit 1 to 9 must appear in every row,
-        ' column and block. This accepts a full, valid grid even when it differs from Ans.
-        For row As Short = 1 To 9
-            For col = 1 To 9
-                If Not InRow(col, row) Then
+        ' Every digit 1 to 9 must appear in every row, column and block. This accepts a full,
+        ' valid grid even when it differs from Ans.
+        For digit As Short = 1 To 9
+            For index = 1 To 9
+                If Not InRow(index, digit) Then
                     Return False
                 End If
             Next
-            For col = 1 To 9
-                If Not InCol(col, row) Then
+            For index = 1 To 9
+                If Not InCol(index, digit) Then
                     Return False
                 End If
             Next
             For block = 1 To 9
-                If Not InBlock(block, row) Then
+                If Not InBlock(block, digit) Then
                     Return False
                 End If
             Next
@@ -767,13 +767,13 @@ Public Class Sudoku
         Dim blockFlag(9) As Boolean
         Dim colFlag(9) As Boolean
         Dim col As Short
-        Dim count As Short
+        Dim startCol As Short
 
         For row As Short = 1 To 9
             ' Next(1, 10) excludes its upper bound, so the starting column is 1 to 9. The scan
             ' wraps from 9 back to 1 and gives up when it returns to the start column.
             col = CType(rnd.Next(1, 10), Short)
-            count = col
+            startCol = col
             block = GetBlock(row, col)
             ' colFlag and blockFlag limit the digit to one cell per column and per block; the row
             ' loop already gives one per row.
@@ -781,7 +781,7 @@ Public Class Sudoku
              pGrid(row, col) > 0
                 col += 1
                 If col > 9 Then col = 1
-                If col = count Then
+                If col = startCol Then
                     Return False
                 End If
                 block = GetBlock(row, col)
@@ -1059,7 +1059,7 @@ Public Class Sudoku
 
         Dim cell As SudCell
         Dim cnt As Short
-        Dim num As Short
+        Dim col As Short
 
         If recalc Then
             ClearDerivedCells()
@@ -1068,11 +1068,10 @@ Public Class Sudoku
             CalcPossiblesLevel3()
         End If
 
-        ' num here is the column index. Because non-fixed values are wiped first, the count
-        ' reflects the givens alone.
+        ' Because non-fixed values are wiped first, the count reflects the givens alone.
         For row As Short = 1 To 9
-            For num = 1 To 9
-                cell = pPuzzle(row, num)
+            For col = 1 To 9
+                cell = pPuzzle(row, col)
                 If cell.Possible.Length = 1 Then cnt += 1
             Next
         Next
@@ -1278,18 +1277,18 @@ Public Class Sudoku
 
         Dim block As Short
         Dim num As Short
-        Dim one As Short = 10
+        Dim fewest As Short = 10
 
-        Dim b As Short
+        Dim least As Short
         For block = 1 To 9
             num = KnownInBlock(block)
-            If num < one Then
-                b = block
-                one = num
+            If num < fewest Then
+                least = block
+                fewest = num
             End If
         Next
 
-        Return b
+        Return least
 
     End Function
 
@@ -1297,14 +1296,14 @@ Public Class Sudoku
 
         Dim block As Short
         Dim num As Short
-        Dim one As Short = 0
+        Dim most As Short = 0
 
         Dim big As Short
         For block = 1 To 9
             num = KnownInBlock(block)
-            If num > one Then
+            If num > most Then
                 big = block
-                one = num
+                most = num
             End If
         Next
 
@@ -1316,21 +1315,21 @@ Public Class Sudoku
 
         Dim block As Short
         Dim num As Short
-        Dim one As Short = 9
+        Dim fewest As Short = 9
 
-        Dim big As Short
+        Dim least As Short
         For block = 1 To 9
             num = FixedInBlock(block)
-            If num < one Then
-                big = block
-                one = num
+            If num < fewest Then
+                least = block
+                fewest = num
             End If
         Next
 
         ' Returns 0 when every block is full.
-        If one = 9 Then big = 0
+        If fewest = 9 Then least = 0
 
-        Return big
+        Return least
 
     End Function
 
