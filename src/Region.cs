@@ -565,7 +565,7 @@ namespace PocketSudoku
                                 {
                                     for (int k = 0; k < result.Length; k++)
                                     {
-                                        Cell c = Cells[(int)result[k]];
+                                        Cell c = Cells[result[k]];
                                         if (c.PencilMarks[j + 1] == true)
                                         {
                                             c.PencilMarks.UnSet(j + 1);
@@ -592,7 +592,7 @@ namespace PocketSudoku
                                     h = new Highlight();
                                     for (int k = 0; k < result.Length; k++)
                                     {
-                                        h.Cells.Add(Cells[(int)result[k]].Position);
+                                        h.Cells.Add(Cells[result[k]].Position);
                                     }
                                     h.Color = Hint.DarkColor;
                                     hint.Highlights.Add(h);

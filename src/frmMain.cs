@@ -624,8 +624,8 @@ namespace PocketSudoku
 			int width = pictureBox1.ClientSize.Width;
 			int height = pictureBox1.ClientSize.Height;
 
-			byte i = (byte)(m_iColumn);
-			byte j = (byte)(m_iRow);
+			byte i = m_iColumn;
+			byte j = m_iRow;
 
 			// Clear
 			if (Board[i, j].Empty)

@@ -329,8 +329,8 @@ namespace PocketSudoku
 
 		public void SetSettings(Settings settings)
 		{
-			nudClearDelay.Value = (decimal)settings.ClearDelay;
-			nudUndo.Value = (decimal)settings.UndoDepth;
+			nudClearDelay.Value = settings.ClearDelay;
+			nudUndo.Value = settings.UndoDepth;
 			cbMistake.Checked = settings.AllowMistakes;
 			cbSkipNumbers.Checked = settings.SkipNumbers;
             cbAutoPause.Checked = settings.AutoPause;
