@@ -91,7 +91,7 @@ namespace PocketSudoku
 		private System.Windows.Forms.MenuItem fileSaveFile;
 		private System.Windows.Forms.MenuItem menuItem2;
 		private System.Windows.Forms.MenuItem gameSquiggly;
-		private System.Windows.Forms.MenuItem menuItem4;
+		private System.Windows.Forms.MenuItem menuGridSize;
 		private System.Windows.Forms.MenuItem gridSize22;
 		private System.Windows.Forms.MenuItem gridSize23;
 		private System.Windows.Forms.MenuItem gridSize32;
@@ -104,7 +104,7 @@ namespace PocketSudoku
 		private System.Windows.Forms.MenuItem gamePencilMarksSemiAutomatic;
 		private System.Windows.Forms.MenuItem gamePencilMarksAutomatic;
 		private System.Windows.Forms.MenuItem menuItem8;
-		private System.Windows.Forms.MenuItem menuItem9;
+		private System.Windows.Forms.MenuItem gamePencilMarksReset;
 		private System.Windows.Forms.MenuItem gameVerticalSymmetry;
 		private System.Windows.Forms.MenuItem gameHorizontalSymmetry;
 		private PocketSudoku.SudokuPictureBox pictureBox1;
@@ -230,14 +230,14 @@ namespace PocketSudoku
             gameLevel_EX.Text = Language["Expert"];
             gameDiagonals.Text = Language["GameDiagonals"];
             gameSquiggly.Text = Language["GameSquiggly"];
-            menuItem4.Text = Language["GameGridSize"];
+            menuGridSize.Text = Language["GameGridSize"];
             gameVerticalSymmetry.Text = Language["GameVerticalSymmetry"];
             gameHorizontalSymmetry.Text = Language["GameHorizontalSymmetry"];
             gamePencilMarks.Text = Language["GamePencilMarks"];
             gamePencilMarksManual.Text = Language["Manual"];
             gamePencilMarksSemiAutomatic.Text = Language["SemiAutomatic"];
             gamePencilMarksAutomatic.Text = Language["Automatic"];
-            menuItem9.Text = Language["GamePencilMarksReset"];
+            gamePencilMarksReset.Text = Language["GamePencilMarksReset"];
             gameSolve.Text = Language["GameSolve"];
             gameSolveCheck.Text = Language["GameSolveCheckProgress"];
             gameSolveIntelligent.Text = Language["GameSolveIntelligent"];
@@ -1783,11 +1783,11 @@ namespace PocketSudoku
             this.gamePencilMarksSemiAutomatic = new System.Windows.Forms.MenuItem();
             this.gamePencilMarksAutomatic = new System.Windows.Forms.MenuItem();
             this.menuItem8 = new System.Windows.Forms.MenuItem();
-            this.menuItem9 = new System.Windows.Forms.MenuItem();
+            this.gamePencilMarksReset = new System.Windows.Forms.MenuItem();
             this.menuItem1 = new System.Windows.Forms.MenuItem();
             this.gameVerticalSymmetry = new System.Windows.Forms.MenuItem();
             this.gameHorizontalSymmetry = new System.Windows.Forms.MenuItem();
-            this.menuItem4 = new System.Windows.Forms.MenuItem();
+            this.menuGridSize = new System.Windows.Forms.MenuItem();
             this.gridSize22 = new System.Windows.Forms.MenuItem();
             this.gridSize23 = new System.Windows.Forms.MenuItem();
             this.gridSize32 = new System.Windows.Forms.MenuItem();
@@ -1963,7 +1963,7 @@ namespace PocketSudoku
             this.menuGame.MenuItems.Add(this.menuItem1);
             this.menuGame.MenuItems.Add(this.gameVerticalSymmetry);
             this.menuGame.MenuItems.Add(this.gameHorizontalSymmetry);
-            this.menuGame.MenuItems.Add(this.menuItem4);
+            this.menuGame.MenuItems.Add(this.menuGridSize);
             this.menuGame.MenuItems.Add(this.gameSquiggly);
             this.menuGame.MenuItems.Add(this.gameDiagonals);
             this.menuGame.MenuItems.Add(this.menuLevel);
@@ -2032,7 +2032,7 @@ namespace PocketSudoku
             this.gamePencilMarks.MenuItems.Add(this.gamePencilMarksSemiAutomatic);
             this.gamePencilMarks.MenuItems.Add(this.gamePencilMarksAutomatic);
             this.gamePencilMarks.MenuItems.Add(this.menuItem8);
-            this.gamePencilMarks.MenuItems.Add(this.menuItem9);
+            this.gamePencilMarks.MenuItems.Add(this.gamePencilMarksReset);
             this.gamePencilMarks.Text = "Pencil Marks";
             // 
             // gamePencilMarksManual
@@ -2055,10 +2055,10 @@ namespace PocketSudoku
             // 
             this.menuItem8.Text = "-";
             // 
-            // menuItem9
+            // gamePencilMarksReset
             // 
-            this.menuItem9.Text = "Reset";
-            this.menuItem9.Click += new System.EventHandler(this.gamePencilMarksReset_Click);
+            this.gamePencilMarksReset.Text = "Reset";
+            this.gamePencilMarksReset.Click += new System.EventHandler(this.gamePencilMarksReset_Click);
             // 
             // menuItem1
             // 
@@ -2074,16 +2074,16 @@ namespace PocketSudoku
             this.gameHorizontalSymmetry.Text = "Horizontal Symmetry";
             this.gameHorizontalSymmetry.Click += new System.EventHandler(this.gameHorizontalSymmetry_Click);
             // 
-            // menuItem4
+            // menuGridSize
             // 
-            this.menuItem4.MenuItems.Add(this.gridSize22);
-            this.menuItem4.MenuItems.Add(this.gridSize23);
-            this.menuItem4.MenuItems.Add(this.gridSize32);
-            this.menuItem4.MenuItems.Add(this.gridSize33);
-            this.menuItem4.MenuItems.Add(this.gridSize34);
-            this.menuItem4.MenuItems.Add(this.gridSize43);
-            this.menuItem4.MenuItems.Add(this.gridSize44);
-            this.menuItem4.Text = "Grid size";
+            this.menuGridSize.MenuItems.Add(this.gridSize22);
+            this.menuGridSize.MenuItems.Add(this.gridSize23);
+            this.menuGridSize.MenuItems.Add(this.gridSize32);
+            this.menuGridSize.MenuItems.Add(this.gridSize33);
+            this.menuGridSize.MenuItems.Add(this.gridSize34);
+            this.menuGridSize.MenuItems.Add(this.gridSize43);
+            this.menuGridSize.MenuItems.Add(this.gridSize44);
+            this.menuGridSize.Text = "Grid size";
             // 
             // gridSize22
             // 
